@@ -1,10 +1,7 @@
 Module Ini
 
-    ''' <summary>
-    ''' The ANSI entry points convert strings through the system code page.
-    ''' </summary>
-    Private Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
-    Private Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
+    ' GetPrivateProfileString and WritePrivateProfileString: kernel32 is not to be had, so the
+    ' stand-in in stubs/Kernel32Profile.vb serves them.
 
     ' Функция возвращает строку из ini-файла
     ' sSection - Ориентир, в котором Windows ищет ключ (ключ-значение)

@@ -541,7 +541,7 @@ Partial Public Class MDIParent1
         Next
     End Sub
 
-    Private Sub MDIParent1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub MDIParent1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Errors are ignored so that a failure closing the splash screen does not stop the exit.
         On Error Resume Next
         SplashScreen1.Close()
@@ -653,7 +653,7 @@ Partial Public Class MDIParent1
     ''' Single-instance check by executable name. The running process counts itself, hence &gt; 1. A
     ''' copy started under a different file name is not detected.
     ''' </summary>
-    Private Sub MDIParent1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MDIParent1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim ApplicationName As String = Process.GetCurrentProcess.MainModule.ModuleName
         Dim ProcessName As String = System.IO.Path.GetFileNameWithoutExtension(ApplicationName)

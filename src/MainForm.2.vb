@@ -3,8 +3,10 @@ Imports System.IO
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
-    Private Declare Function PeekMessage Lib "user32" Alias "PeekMessageA" (ByRef lpMsg As MSG, ByVal hwnd As Integer, _
-    ByVal wMsgFilterMin As Integer, ByVal wMsgFilterMax As Integer, ByVal wRemoveMsg As Integer) As Integer
+    ' The FFT library's entry points; no code that is reached calls them.
+    Private Declare Function EoFFTInit Lib "EoFFT" (ByVal hbsi As Integer, ByVal fftSize As Short, ByVal inputStamp As Integer, ByVal txStart As Integer, ByVal rcStart As Integer, ByVal qs As Integer, ByVal colors As Integer, ByVal maxF As Double, ByVal prf As Double, ByRef rows As Integer) As Integer
+    Private Declare Sub EoFFT Lib "EoFFT" (ByVal handle As Integer, ByRef re As Single, ByRef im As Single)
+    Private Declare Sub EoFFTClose Lib "EoFFT" (ByVal handle As Integer)
 
     ''' <summary>
     ''' Download FFT in the memory - need very big memory

@@ -387,4 +387,37 @@ Partial Public Class MainForm
     Private Message As MSG
 
 
+    Public Sub HS_Change()
+    End Sub
+
+    Public Sub CreatBscan_Array()
+    End Sub
+
+    Public Sub CreatBscan_Array_Cort()
+    End Sub
+
+    Public Sub EndFile()
+    End Sub
+
+    Public Sub ChangeView()
+    End Sub
+
+    Public Sub GetGlobalSettings()
+    End Sub
+
+    Public Sub AktivateMe()
+    End Sub
+
+    Public Sub RedrawPalBMP()
+    End Sub
+
+    Private Sub BeginDrawWiggl()
+    End Sub
+
+    Private Sub CalluppdateRuller()
+    End Sub
+
+    Private Sub InitializeComponent()
+    End Sub
+
 End Class

@@ -595,4 +595,10 @@ L0:
     Private Sub txtTPage_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTPage.TextChanged
 
     End Sub
+    Private Sub document_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    End Sub
+
+    Private Sub picWigg_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    End Sub
+
 End Class
