@@ -487,7 +487,7 @@ Partial Public Class MainForm
     ''' Shows HS below the picture when BscWigg is 0, otherwise HS_Wigg. It stores the picture
     ''' bounds before the rulers are redrawn.
     ''' </summary>
-    Private Sub picWattefall_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub picWattefall_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles picWattefall.Resize
         ' Show Wigg at bottom - check form settings
         ' if Wigg = 0 - Matrix report  - normal
         PublicSettings.BscWigg = lblWigg.Text

@@ -557,9 +557,9 @@ err_:
 
     ''' <summary>
     ''' Draws the axis captions around the rulers. Units come from lblUn_dp, where 0 is m, 1 is cm,
-    ''' 2 is feet and 3 is inch. This handles SplitContainer1.Paint despite the handler's name.
+    ''' 2 is feet and 3 is inch. It paints Panel1, which holds the rulers.
     ''' </summary>
-    Private Sub SplitContainer1_Panel1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles SplitContainer1.Paint
+    Private Sub SplitContainer1_Panel1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles SplitContainer1.Panel1.Paint
 
         Dim fontOK As New Font("Arial", 8)
         Dim Dis_f As String
@@ -774,20 +774,20 @@ err_:
             ' + 4n, green at 26 + 4n and blue at 27 + 4n. R_Array, G_Array and B_Array must
             ' already be large enough to hold every record.
             For rpos = lmp To LOF(fn) - 4 Step 4
-                FileGet(1, BYTESREAD, rpos)
+                FileGet(fn, BYTESREAD, rpos)
                 R_Array(ii) = BYTESREAD
                 ii = ii + 1
             Next rpos
             ii = 0
             For gpos = lmp + 1 To LOF(fn) - 4 Step 4
-                FileGet(1, BYTESREAD, gpos)
+                FileGet(fn, BYTESREAD, gpos)
                 G_Array(ii) = BYTESREAD
                 ii = ii + 1
             Next gpos
 
             ii = 0
             For bpos = lmp + 2 To LOF(fn) - 4 Step 4
-                FileGet(1, BYTESREAD, bpos)
+                FileGet(fn, BYTESREAD, bpos)
                 B_Array(ii) = BYTESREAD
                 ii = ii + 1
 

@@ -522,7 +522,7 @@ SiLut:
 
 
 
-    Private Sub MainForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MainForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         On Error GoTo SetWithError
         PW = picWattefall.Width
         PH = picWattefall.Height
@@ -540,7 +540,7 @@ SetWithError:
 
     End Sub
 
-    Private Sub MainForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MainForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         If lblDoZoom.Text = "0" Then
             RangeValue = lblRange.Text
         Else
@@ -548,7 +548,7 @@ SetWithError:
         End If
     End Sub
 
-    Private Sub MainForm_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MainForm_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
 
         On Error GoTo LBLdep
             ' Only a non-zero depth replaces Dep. Non-numeric text jumps to LBLdep.

@@ -387,37 +387,377 @@ Partial Public Class MainForm
     Private Message As MSG
 
 
+#Region "Profile view"
+    ''' <summary>
+    ''' Runs inside Show, before the next file of a multi-file open is read: the reader's values
+    ''' become this window's own (GetGlobalSettings copies them back), then the first view is drawn.
+    ''' </summary>
+    Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        lblTempF.Text = MyTmpFile
+        lblTsize.Text = FileLen(MyTmpFile)
+        lblOpenFile.Text = OpenFileName
+        lblNoPath.Text = My.Computer.FileSystem.GetName(OpenFileName)
+        lblIsFile.Text = OExt_nu
+        lblSampl.Text = Sp_Samples
+        lblAmScans.Text = Sp_Amount
+        lblRange.Text = Time_Range
+        lblMaxB_y.Text = MaxB_y
+        lblmin_y.Text = min_y
+        lblBits.Text = Sp_bits
+        lblTempSize.Text = Sp_Size
+        lblScansBscan.Text = ScansBscan
+        lblScansBscanGSkip.Text = ScansBscan
+        lblWigg.Text = BscWigg
+        lblAscan.Text = ShowAscan
+        lblDconst.Text = DConst
+        lblScMet.Text = SP_ScansMeter
+        lblScanSec.Text = SP_ScansSecond
+        lblPos.Text = Sp_Pos
+        lblSampRate.Text = Sp_SampleRate
+        lblStack.Text = Stacking
+        lblHPFR.Text = HP_fr
+        lblLPFR.Text = LP_fr
+        lblChan.Text = Sp_Ch_N
+        lblMarkerAm.Text = SP_MarkerAm
+        lblBackGr.Text = SPBackGr
+        lblSystem.Text = SP_System
+        lblSystemU.Text = VelrorenFiles.SystemU
+        lblGPs.Text = SP_GPS
+        lbldistans.Text = SP_dist
+        lblGStart.Text = VelrorenFiles.StGain_info
+        lblGEnd.Text = VelrorenFiles.EndGain_info
+        lblAmountP.Text = GSII.RangeGainIndex
+        If GSII.RGArray IsNot Nothing Then
+            For MaxB As Integer = 1 To Math.Min(GSII.RangeGainIndex, UBound(GSII.RGArray))
+                lstGain.Items.Add(GSII.RGArray(MaxB))
+            Next
+        End If
+        lblMetrMark.Text = GSII.MetrMark
+        If GSII.MetrMark <> 0 Then lblMMM.Text = 1 / GSII.MetrMark
+        lblYear.Text = YearM : lblMonth.Text = MonthM : lblDay.Text = DayM
+        lblHour.Text = HourM : lblMin.Text = MinM : lblSec.Text = SekM
+        txtText.Text = MDIParent1.TextBox1.Text
+        lblPalette.Text = PalName
+        lblTrN.Text = TrN
+        lblLST.Text = LSet
+        lblRST.Text = RSet
+        lblUn_dp.Text = Un_dp
+        lblW_a.Text = W_A : lblW_Spn.Text = W_Spn : lblW_ch.Text = W_Ch : lblAmWig.Text = AmWig
+        lblSma.Text = CleanFile.SMa
+
+        formatPal = PixelFormat.Format8bppIndexed
+        format_Pix = formatPal
+        Bred_bmp = 256
+        Height_bmp = 50
+        ReDim R_Array(256), G_Array(256), B_Array(256), R_ArrayP(256), G_ArrayP(256), B_ArrayP(256)
+        mPoints = New List(Of Point)
+        mPoints_vert = New List(Of Point)
+        mainFont = New Font("Arial", 7)
+        SelColorCur = Color.Black
+        ShowProfile()
+        GetMarkersNoW()
+        PublicSettings.SelectedFormTag = Me
+        PublicSettings.Aktivate = True
+    End Sub
+
+    ''' <summary>
+    ''' The window's labels into its fields, the scroll range, palette, picture and rulers: what
+    ''' Load and ChangeView share.
+    ''' </summary>
+    Private Sub ShowProfile()
+        UppdateLocalSettings()
+        Max_Y_val = lblMaxB_y.Text
+        MyTmpFile_val = lblTempF.Text
+        LSetLoc = lblLST.Text
+        RSetLoc = lblRST.Text
+        Un_dpLoc = lblUn_dp.Text
+        ' HS.Value is the first trace shown; the last full view starts at Maximum.
+        HS.Minimum = 0
+        HS.Maximum = Math.Max(0, Records() - ScansBscanLoc)
+        HS.Value = 0
+        RedrawPalBMP()
+        picWattefall_Resize(Me, EventArgs.Empty)
+        MainForm_Resize(Me, EventArgs.Empty)
+        If lblWigg.Text = "1" Then
+            ApplyWiggSettings()
+            UppdateWiggle()
+        Else
+            CreatBscan_Array()
+        End If
+        CalluppdateRuller()
+    End Sub
+
+    ''' <summary>Traces in the temp file, which the readers write one fewer of than lblAmScans says.</summary>
+    Private Function Records() As Long
+        Return CLng(lblTsize.Text) \ ((Sp_SamplesLoc + 4) * 4)
+    End Function
+
     Public Sub HS_Change()
+        CreatBscan_Array()
     End Sub
 
+    Private Sub HS_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles HS.Scroll
+        HS_Change()
+    End Sub
+
+    ''' <summary>
+    ''' Draws the view of ScansBscanLoc traces from HS.Value, or the short tail when fewer remain.
+    ''' </summary>
     Public Sub CreatBscan_Array()
+        If Records() - HS.Value < ScansBscanLoc Then
+            CreatBscan_Array_Cort()
+        Else
+            DrawBscan(ScansBscanLoc)
+        End If
     End Sub
 
+    ''' <summary>The tail: the traces left after HS.Value, at the scale of a full view.</summary>
     Public Sub CreatBscan_Array_Cort()
+        DrawBscan(Math.Max(0, Records() - HS.Value))
+    End Sub
+
+    ''' <summary>
+    ''' Traces run left to right and samples top to bottom; an amplitude v takes the palette entry
+    ''' (v + Max_Y_val) / Max_Y_val * 127, clamped to 0..255, as PrintNu maps it.
+    ''' </summary>
+    Private Sub DrawBscan(ByVal traces As Long)
+        If MyPalette Is Nothing Or ScansBscanLoc < 1 Or Sp_SamplesLoc < 1 Then Exit Sub
+        Dim rec As Long = Sp_SamplesLoc + 4
+        Dim FF As Integer = FreeFile()
+        ReDim BscanArrayLoc(Math.Max(traces * rec - 1, 0))
+        FileOpen(FF, MyTmpFile_val, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
+        If traces > 0 Then FileGet(FF, BscanArrayLoc, HS.Value * rec * 4 + 1)
+        FileClose(FF)
+
+        Dim colors(255) As Integer
+        For i As Integer = 0 To 255
+            colors(i) = MyPalette.Entries(i).ToArgb()
+        Next
+        width_b = ScansBscanLoc
+        height_b = Sp_SamplesLoc
+        Dim pixels(width_b * height_b - 1) As Integer
+        For i As Integer = 0 To pixels.Length - 1
+            pixels(i) = SystemColors.Control.ToArgb()
+        Next
+        For xg As Integer = 0 To traces - 1
+            For yg As Integer = 0 To height_b - 1
+                Dim sing As Single = (BscanArrayLoc(xg * rec + yg) + Max_Y_val) / Max_Y_val * 127
+                pixels(yg * width_b + xg) = colors(CInt(Math.Min(Math.Max(sing, 0), 255)))
+            Next
+        Next
+        ShowPicture(pixels)
+    End Sub
+
+    ''' <summary>Puts width_b x height_b ARGB pixels into picWattefall and paints them at once.</summary>
+    Private Sub ShowPicture(ByVal pixels() As Integer)
+        MyBitmap = New Bitmap(width_b, height_b, PixelFormat.Format32bppArgb)
+        Dim data As BitmapData = MyBitmap.LockBits(New Rectangle(0, 0, width_b, height_b), ImageLockMode.WriteOnly, PixelFormat.Format32bppArgb)
+        Marshal.Copy(pixels, 0, data.Scan0, pixels.Length)
+        MyBitmap.UnlockBits(data)
+        img1 = picWattefall.Image
+        picWattefall.Image = MyBitmap
+        If img1 IsNot Nothing Then img1.Dispose()
+        picWattefall.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' The wiggle picture left by UppdateWiggle: SizeS rows of Sp_SamplesLoc bytes in ToBmpArray,
+    ''' each row one column of the picture, through the wiggle palette.
+    ''' </summary>
+    Private Sub BeginDrawWiggl()
+        width_b = SizeS
+        height_b = Sp_SamplesLoc
+        Dim pixels(width_b * height_b - 1) As Integer
+        For xg As Integer = 0 To width_b - 1
+            For yg As Integer = 0 To height_b - 1
+                pixels(yg * width_b + xg) = MyPaletteWiggle.Entries(PublicSettings.ToBmpArray(xg * height_b + yg)).ToArgb()
+            Next
+        Next
+        ShowPicture(pixels)
     End Sub
 
     Public Sub EndFile()
+        HS.Value = HS.Maximum
+        CreatBscan_Array()
     End Sub
 
+    ''' <summary>Takes the changed global view settings into this window and shows it anew.</summary>
     Public Sub ChangeView()
+        lblScansBscan.Text = ScansBscan
+        lblScansBscanGSkip.Text = ScansBscan
+        lblWigg.Text = BscWigg
+        lblAscan.Text = ShowAscan
+        lblUn_dp.Text = Un_dp
+        lblLST.Text = LSet
+        lblRST.Text = RSet
+        lblAmWig.Text = AmWig
+        ShowProfile()
     End Sub
 
+    ''' <summary>
+    ''' This window's values back into the globals that File Info, Print and the savers read: the
+    ''' reverse of Load.
+    ''' </summary>
     Public Sub GetGlobalSettings()
+        MyTmpFile = lblTempF.Text
+        OpenFileName = lblOpenFile.Text
+        FileName_noPath = lblNoPath.Text
+        OExt_nu = lblIsFile.Text
+        IsGSF_File = (OExt_nu = 0)
+        IsDzt_File = (OExt_nu = 1)
+        IsMala_File = (OExt_nu = 2)
+        IsSegy_File = (OExt_nu = 3)
+        IsSeg2_File = (OExt_nu = 4)
+        IsSensors_File = (OExt_nu = 5)
+        IsIDS_File = (OExt_nu = 6)
+        Sp_Samples = lblSampl.Text
+        Sp_Amount = lblAmScans.Text
+        Time_Range = lblRange.Text
+        MaxB_y = lblMaxB_y.Text
+        min_y = lblmin_y.Text
+        Sp_bits = lblBits.Text
+        Sp_Size = lblTempSize.Text
+        ScansBscan = lblScansBscan.Text
+        ScansBscanGSkip = lblScansBscanGSkip.Text
+        BscWigg = lblWigg.Text
+        ShowAscan = lblAscan.Text
+        DConst = lblDconst.Text
+        SP_ScansMeter = lblScMet.Text
+        SP_ScansSecond = lblScanSec.Text
+        Sp_Pos = lblPos.Text
+        Sp_SampleRate = lblSampRate.Text
+        Stacking = lblStack.Text
+        HP_fr = lblHPFR.Text
+        LP_fr = lblLPFR.Text
+        Sp_Ch_N = lblChan.Text
+        SP_MarkerAm = lblMarkerAm.Text
+        SPBackGr = lblBackGr.Text
+        SP_System = lblSystem.Text
+        VelrorenFiles.SystemU = lblSystemU.Text
+        SP_GPS = lblGPs.Text
+        SP_dist = lbldistans.Text
+        VelrorenFiles.StGain_info = lblGStart.Text
+        VelrorenFiles.EndGain_info = lblGEnd.Text
+        GSII.RangeGainIndex = lblAmountP.Text
+        ReDim GSII.RGArray(Math.Max(GSII.RangeGainIndex, 1))
+        For MaxB As Integer = 1 To lstGain.Items.Count
+            GSII.RGArray(MaxB) = lstGain.Items(MaxB - 1)
+        Next
+        GSII.MetrMark = lblMetrMark.Text
+        YearM = lblYear.Text : MonthM = lblMonth.Text : DayM = lblDay.Text
+        HourM = lblHour.Text : MinM = lblMin.Text : SekM = lblSec.Text
+        MDIParent1.TextBox1.Text = txtText.Text
+        PalName = lblPalette.Text
+        TrN = lblTrN.Text
+        Un_dp = lblUn_dp.Text
+        Dep = lblDep.Text
     End Sub
 
-    Public Sub AktivateMe()
+    ''' <summary>
+    ''' Makes this window's file the current one. While a file is being read (Aktivate False) the
+    ''' globals belong to the reader and are left alone.
+    ''' </summary>
+    Public Sub AktivateMe() Handles MyBase.Activated
+        If Not PublicSettings.Aktivate Or lblTempF.Text = "" Then Exit Sub
+        PublicSettings.SelectedFormTag = Me
+        GetGlobalSettings()
+        MDIParent1.SpAm.Text = "Amount of scans :" & Sp_Amount
+        MDIParent1.MaAm.Text = "Amount of markers :" & SP_MarkerAm
+        MDIParent1.FileNa.Text = lblNoPath.Text
+        UpdateRulers()
     End Sub
 
+    ''' <summary>Closing frees the window's slot and its temp file.</summary>
+    Private Sub MainForm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        PublicSettings.m_ChildFormNumber = PublicSettings.m_ChildFormNumber - 1
+        If PublicSettings.SelectedFormTag Is Me Then PublicSettings.SelectedFormTag = Nothing
+        Try
+            Kill(lblTempF.Text)
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Loads the palette that PalName names (a palette change sets it) into MyPalette and the
+    ''' colour bar, before the picture is drawn again.
+    ''' </summary>
     Public Sub RedrawPalBMP()
-    End Sub
-
-    Private Sub BeginDrawWiggl()
+        If PalName <> "" Then lblPalette.Text = PalName
+        GorBMP()
+        DrawBMP_Paletter()
+        Pal_Ruller.Invalidate()
     End Sub
 
     Private Sub CalluppdateRuller()
+        CalculateTimeRange()
+        CalculateDapthValue()
+        lblDep.Text = Dep
+        RecalculateDepth()
+        UpdateRulers()
     End Sub
 
-    Private Sub InitializeComponent()
+    ''' <summary>
+    ''' Ten major steps across the picture, ten minor steps each: trace numbers from HS.Value, or
+    ''' the distance of those traces when GSet is 0.
+    ''' </summary>
+    Private Sub G_Ruler_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles G_Ruler.Paint
+        If mainFont Is Nothing Then Exit Sub
+        Dim ScMet As Single = CSng(lblScMet.Text)
+        If ScMet = 0 Then ScMet = 1
+        For i As Integer = 0 To 100
+            Dim x As Single = i * MinStepG
+            e.Graphics.DrawLine(Pens.Black, x, 0, x, If(i Mod 10 = 0, 10, If(i Mod 5 = 0, 7, 4)))
+            If i Mod 10 = 0 Then
+                Dim trace As Single = HS.Value + i \ 10 * ScansBscan_10
+                Dim text As String = If(GSet = 0, Format(trace / ScMet, "0.##"), CStr(CLng(trace)))
+                e.Graphics.DrawString(text, mainFont, Brushes.Black, x + 1, 10)
+            End If
+        Next
     End Sub
+
+    Private Sub Ruler_Left_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Ruler_Left.Paint
+        KofG_left = DrawVerticalRuler(e.Graphics, Ruler_Left, LSetLoc, True)
+    End Sub
+
+    Private Sub Ruler_Right_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Ruler_Right.Paint
+        KofG_Right = DrawVerticalRuler(e.Graphics, Ruler_Right, RSetLoc, False)
+    End Sub
+
+    ''' <summary>
+    ''' Time (setting 1: 0 to the time range in steps of RangeStep_Time) or depth (setting 0: 0 to
+    ''' lblDep in steps of RangeStep_Depth) down the ruler, ticks on the side next to the picture.
+    ''' Returns the pixels of one major step.
+    ''' </summary>
+    Private Function DrawVerticalRuler(ByVal g As Graphics, ByVal ruler As PictureBox, ByVal setting As Short, ByVal atLeft As Boolean) As Single
+        If mainFont Is Nothing Then Return 0
+        Dim range As Single = If(setting = 1, Time_Range_val, CSng(lblDep.Text))
+        Dim stepV As Single = If(setting = 1, RangeStep_Time, RangeStep_Depth)
+        If Not (range > 0 And stepV > 0) Or Single.IsInfinity(range) Then Return 0
+        Dim pixels As Single = ruler.Height / range * stepV
+        Dim edge As Single = If(atLeft, ruler.Width - 1, 0)
+        Dim direction As Single = If(atLeft, -1, 1)
+        For i As Integer = 0 To CInt(Math.Floor(range / stepV * 5))
+            Dim y As Single = i * pixels / 5
+            g.DrawLine(Pens.Black, edge, y, edge + direction * If(i Mod 5 = 0, 8, 4), y)
+            If i Mod 5 = 0 Then
+                Dim text As String = Format(i \ 5 * stepV, "0.##")
+                Dim x As Single = If(atLeft, edge - 9 - g.MeasureString(text, mainFont).Width, 9)
+                g.DrawString(text, mainFont, Brushes.Black, x, Math.Max(y - 6, 0))
+            End If
+        Next
+        Return pixels
+    End Function
+
+    ''' <summary>The amplitudes under the colour bar: -MaxB_y, 0 and +MaxB_y.</summary>
+    Private Sub Pal_Ruller_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Pal_Ruller.Paint
+        If mainFont Is Nothing Then Exit Sub
+        For i As Integer = 0 To 2
+            Dim x As Single = picPal2.Left - Pal_Ruller.Left + i * (picPal2.Width - 1) / 2
+            Dim text As String = CStr((i - 1) * CSng(lblMaxB_y.Text))
+            e.Graphics.DrawLine(Pens.Black, x, 0, x, 4)
+            e.Graphics.DrawString(text, mainFont, Brushes.Black, x - e.Graphics.MeasureString(text, mainFont).Width * i / 2, 5)
+        Next
+    End Sub
+#End Region
 
 End Class
