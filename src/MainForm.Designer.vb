@@ -157,7 +157,6 @@ Partial Class MainForm
         Me.lblAmSD = StoreLabel("0")
         Me.lblPFr = StoreLabel("0")
         Me.lblDrawGPS_Markers = StoreLabel("0")
-        Me.SplitContainer1.SuspendLayout()
         Me.SuspendLayout()
         '
         'SplitContainer1: Panel1 holds the profile from the form's client origin
@@ -251,7 +250,6 @@ Partial Class MainForm
         Me.Controls.Add(Me.SplitContainer1)
         Me.Name = "MainForm"
         Me.Text = "MainForm"
-        Me.SplitContainer1.ResumeLayout(False)
         Me.ResumeLayout(False)
 
     End Sub

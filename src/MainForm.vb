@@ -708,7 +708,7 @@ Partial Public Class MainForm
             Dim x As Single = i * MinStepG
             e.Graphics.DrawLine(Pens.Black, x, 0, x, If(i Mod 10 = 0, 10, If(i Mod 5 = 0, 7, 4)))
             If i Mod 10 = 0 Then
-                Dim trace As Single = HS.Value + i \ 10 * ScansBscan_10
+                Dim trace As Single = HS.Value + (i \ 10) * ScansBscan_10
                 Dim text As String = If(GSet = 0, Format(trace / ScMet, "0.##"), CStr(CLng(trace)))
                 e.Graphics.DrawString(text, mainFont, Brushes.Black, x + 1, 10)
             End If
@@ -740,7 +740,7 @@ Partial Public Class MainForm
             Dim y As Single = i * pixels / 5
             g.DrawLine(Pens.Black, edge, y, edge + direction * If(i Mod 5 = 0, 8, 4), y)
             If i Mod 5 = 0 Then
-                Dim text As String = Format(i \ 5 * stepV, "0.##")
+                Dim text As String = Format((i \ 5) * stepV, "0.##")
                 Dim x As Single = If(atLeft, edge - 9 - g.MeasureString(text, mainFont).Width, 9)
                 g.DrawString(text, mainFont, Brushes.Black, x, Math.Max(y - 6, 0))
             End If

@@ -26,15 +26,15 @@ Public Class StartTests
     <Fact>
     Public Sub ExitSavesSettingsThatTheNextStartReads()
         Dim parent As MDIParent1 = TestApp.Main()
-        PublicSettings.PaN = "pal5.pal"
+        PublicSettings.Pal8N = "pal7.pal"
         parent.ExitToolStripMenuItem.PerformClick()
         Assert.True(parent.IsDisposed)
-        Assert.Contains("PaN=pal5.pal", TestApp.IniText())
-        Assert.DoesNotContain("PaN=pal1.pal", TestApp.IniText())
-        PublicSettings.PaN = ""
+        Assert.Contains("Pal8N=pal7.pal", TestApp.IniText())
+        Assert.DoesNotContain("Pal8N=pal8.pal", TestApp.IniText())
+        PublicSettings.Pal8N = ""
         TestApp.Main()
-        Assert.Equal("pal5.pal", PublicSettings.PaN)
-        PublicSettings.PaN = "pal1.pal"
+        Assert.Equal("pal7.pal", PublicSettings.Pal8N)
+        PublicSettings.Pal8N = "pal8.pal"
         Forms.MDIParent1.SaveToINI()
     End Sub
 
