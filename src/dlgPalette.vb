@@ -1010,7 +1010,7 @@ Public Class dlgPalette
         pal7P.BorderStyle = BorderStyle.FixedSingle
         pal8P.BorderStyle = BorderStyle.FixedSingle
     End Sub
-    Private Sub Sel5_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Sel5_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles pal5P.MouseLeave
         pal5P.BorderStyle = BorderStyle.FixedSingle
     End Sub
     Private Sub pal5P_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pal5P.MouseMove
@@ -1056,7 +1056,7 @@ Public Class dlgPalette
         pal7P.BorderStyle = BorderStyle.FixedSingle
         pal8P.BorderStyle = BorderStyle.Fixed3D
     End Sub
-    Private Sub Sel6_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Sel6_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles pal6P.MouseLeave
         pal6P.BorderStyle = BorderStyle.FixedSingle
     End Sub
     Private Sub pal7P_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles pal7P.MouseLeave

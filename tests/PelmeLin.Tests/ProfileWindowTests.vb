@@ -15,7 +15,7 @@ Public Class ProfileWindowTests
         Next
     End Sub
 
-    Private Shared Sub CloseAll(ByVal parent As MDIParent1)
+    Public Shared Sub CloseAll(ByVal parent As MDIParent1)
         For Each f As Form In parent.MdiChildren
             f.Close()
         Next
@@ -74,7 +74,7 @@ Public Class ProfileWindowTests
         Dim win As MainForm = Profiles.Open(parent, Profiles.Gsf("click.gsf", 20)).Single()
         Dim pic As PictureBox = win.picWattefall
         Dim args As New MouseEventArgs(MouseButtons.Left, 1, (pic.Width - 2) \ 2 + 2, pic.Height \ 2, 0)
-        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pic, {args})
+        TestApp.Raise(pic, "OnMouseDown", args)
         ' the middle of the picture: trace 250 of 500, half of 64 ns, 250 traces at 50 a metre
         Assert.StartsWith("Trace Nr 250  ,Time(nS) " & Format(args.Y * 64 / pic.Height, "##.#") & " ,Distance 5", parent.tstTraceNr.Text)
         CloseAll(parent)

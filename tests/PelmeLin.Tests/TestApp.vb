@@ -50,6 +50,11 @@ Module TestApp
         End Try
     End Sub
 
+    ''' <summary>Raises a control's event as the user's action does, e.g. Raise(pic, "OnClick", EventArgs.Empty).</summary>
+    Public Sub Raise(ByVal c As Control, ByVal method As String, ByVal args As EventArgs)
+        GetType(Control).GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {args})
+    End Sub
+
     Public Function IniText() As String
         Return IO.File.ReadAllText(IO.Path.Combine(AppData, "PelmeLin_Viewer", "PelmeLin_Viewer.ini"))
     End Function
