@@ -8,7 +8,7 @@ Public Class StartTests
         Assert.Equal("pal8.pal", PublicSettings.Pal8N)
         Assert.Equal("0", PublicSettings.Bg)
         Assert.True(parent.RG.Available)
-        Assert.Contains("PelmeLin_Viewer\\GPRpal\\PelmeLinPalette\\", PublicSettings.PalName)
+        Assert.Contains("PelmeLin_Viewer\GPRpal\PelmeLinPalette\", PublicSettings.PalName)
     End Sub
 
     <Fact>
