@@ -6,7 +6,7 @@ Imports System.IO.File
 Partial Public Class MDIParent1
     Inherits System.Windows.Forms.Form
 
-    Private Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
+    ' ShellExecute: shell32 is not to be had, so the stand-in in stubs/Shell32.vb serves it.
 
     Private Sub SaveMala()
         ' зберегти у форматі мала

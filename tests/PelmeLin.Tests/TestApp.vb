@@ -34,7 +34,7 @@ Module TestApp
     Public Sub WhenShown(Of T As Form)(ByVal action As Action, ByVal answer As Action(Of T))
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse()
                                        If TypeOf f Is T AndAlso f.Visible AndAlso f.Modal Then
                                            timer.Stop()
                                            answer(DirectCast(f, T))
@@ -54,6 +54,16 @@ Module TestApp
     Public Sub Raise(ByVal c As Control, ByVal method As String, ByVal args As EventArgs)
         GetType(Control).GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {args})
     End Sub
+
+    ''' <summary>Runs action and answers the message box it shows with OK; returns the message.</summary>
+    Public Function MessageOf(ByVal action As Action) As String
+        Dim text As String = Nothing
+        WhenShown(Of Form)(action, Sub(box)
+                                       text = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)
+                                       box.DialogResult = DialogResult.OK
+                                   End Sub)
+        Return text
+    End Function
 
     Public Function IniText() As String
         Return IO.File.ReadAllText(IO.Path.Combine(AppData, "PelmeLin_Viewer", "PelmeLin_Viewer.ini"))
