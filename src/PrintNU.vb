@@ -595,10 +595,47 @@ L0:
     Private Sub txtTPage_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTPage.TextChanged
 
     End Sub
+    ''' <summary>
+    ''' Renders page PageNumber: ScansPage traces from the start trace (one page further on for each
+    ''' page), drawn by CreateImage into picImage in the window's palette, with the file name
+    ''' (TextBox3) above and the footer line (TextBox4) below, until PagePrint pages are done.
+    ''' </summary>
     Private Sub document_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        index = ScanStrart + PageNumber * ScansPage
+        LastTraces = Sp_Amount - index
+        bmpHeight = Sp_Samples
+        picImage.Image = Nothing
+        CreateImage()
+        ' The page is put together as one picture: Mono's printing scales text and images apart.
+        Dim area As Rectangle = e.MarginBounds
+        Using page As New Bitmap(area.Width, area.Height), g As Graphics = Graphics.FromImage(page), font As New Font("Arial", 10)
+            Dim top As Integer = 2 * font.Height
+            Dim bottom As Integer = area.Height - 2 * font.Height
+            g.Clear(Color.White)
+            g.DrawString(TextBox3.Text, font, Brushes.Black, 0, 0)
+            If picImage.Image IsNot Nothing Then g.DrawImage(picImage.Image, New Rectangle(0, top, area.Width, bottom - top))
+            g.DrawString(TextBox4.Text, font, Brushes.Black, 0, bottom + font.Height \ 2)
+            e.Graphics.DrawImage(page, area)
+        End Using
+        PageNumber = PageNumber + 1
+        PageNr = PageNumber
+        e.HasMorePages = PageNumber < PagePrint
     End Sub
 
+    ''' <summary>
+    ''' The wiggle preview, while DrawWiggle is set: the trace in WigglArray as a curve of the given
+    ''' tension through its bend points, in the wiggle palette's line colour.
+    ''' </summary>
     Private Sub picWigg_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        If Not DrawWiggle Or WigglArray Is Nothing Or Max_Y_val = 0 Or Sp_Samples_val < 2 Then Exit Sub
+        BendPoints.Clear()
+        For s As Integer = 0 To Math.Min(Sp_Samples_val, WigglArray.Length) - 1
+            BendPoints.Add(New Point(CInt(picWigg.Width / 2 * (1 + WigglArray(s) / Max_Y_val)), CInt(s * picWigg.Height / Sp_Samples_val)))
+        Next
+        Dim line As Color = If(MyPaletteWiggle Is Nothing, Color.Black, MyPaletteWiggle.Entries(128))
+        Using pen As New Pen(line)
+            e.Graphics.DrawCurve(pen, BendPoints.ToArray(), tension)
+        End Using
     End Sub
 
 End Class

@@ -17,6 +17,10 @@ Module Profiles
 
     ''' <summary>A .gsf of the given traces of 64 samples; markers flag the temp records named.</summary>
     Public Function Gsf(ByVal name As String, ByVal traces As Integer, ParamArray markers() As Integer) As String
+        Return Gsf(name, traces, AddressOf Value, markers)
+    End Function
+
+    Public Function Gsf(ByVal name As String, ByVal traces As Integer, ByVal sample As Func(Of Integer, Integer, Short), ByVal markers() As Integer) As String
         Dim path As String = IO.Path.Combine(Folder(), name)
         Using w As New IO.BinaryWriter(IO.File.Create(path))
             w.Write(New Byte(1498 + traces * 168) {})
@@ -27,7 +31,7 @@ Module Profiles
             For t As Integer = 0 To traces - 1
                 w.Seek(1499 + t * 168, IO.SeekOrigin.Begin)
                 For k As Integer = 0 To 63
-                    w.Write(Value(t, k))
+                    w.Write(sample(t, k))
                 Next
             Next
             For Each m As Integer In markers
