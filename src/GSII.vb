@@ -816,7 +816,8 @@ Error2:
             ' appended.
             ReDim TextString(Text_length)
             FileOpen(FileNumber, OpenFileRealPath, OpenMode.Binary, OpenAccess.Read, OpenShare.Default)
-            FileGet(FileNumber, TextString, Start_text)
+            ' The header holds a 0-based offset; FileGet positions are 1-based.
+            FileGet(FileNumber, TextString, Start_text + 1)
             FileClose(FileNumber)
         End If
 

@@ -35,11 +35,11 @@ Module Mala
         'Makes the rad3 file as rad file the corresponding RAD-FIL to read from!
 
         files_in_folder = My.Computer.FileSystem.GetParentPath(PublicSettings.OpenFileRealPath)
-        ' The whole path is lower-cased. Windows paths are case-insensitive, so File.Exists still
-        ' finds the header. Replace changes every "rd3" in the name, not only the extension.
+        ' The name is lower-cased; the folder keeps its case, which a file system other than Windows'
+        ' needs. Replace changes every "rd3" in the name, not only the extension.
         name_file_rd3 = LCase(My.Computer.FileSystem.GetName(PublicSettings.OpenFileRealPath))
         name_file_rd = name_file_rd3.Replace("rd3", "rad")
-        SensorsSoftword.Lcase_file_name = LCase(files_in_folder & "\" & name_file_rd)
+        SensorsSoftword.Lcase_file_name = files_in_folder & "\" & name_file_rd
 
         OpenFileRealPath_rd = SensorsSoftword.Lcase_file_name
 
@@ -154,7 +154,6 @@ Module Mala
             PublicSettings.Time_Range = (malo_samples / charspectime) * 1000.0
         End If
 
-        PublicSettings.Sp_SampleRate = (PublicSettings.Sp_Samples / (PublicSettings.Time_Range * 0.000000001))
         Text_mala_start = 0
 
         'look for TEXT
@@ -186,8 +185,8 @@ Module Mala
 
             If (UCase(Chr(byteCh(0))) = "D") And (UCase(Chr(byteCh(1))) = "I") And (UCase(Chr(byteCh(2))) = "S") And (UCase(Chr(byteCh(3))) = "T") And (UCase(Chr(byteCh(4))) = "A") And (UCase(Chr(byteCh(5))) = "N") And (Chr(byteCh(6)) = "C") And (Chr(byteCh(7)) = "E") And (Chr(byteCh(9)) = "I") And (UCase(Chr(byteCh(10))) = "N") And (UCase(Chr(byteCh(11))) = "T") Then
 
-                ' Collects characters from 19 bytes after the label until the first O or o.
-                For intNumScans = i + 19 To file_length - 11
+                ' Collects characters from 18 bytes after the label (its length) until the first O or o.
+                For intNumScans = i + 18 To file_length - 11
                     FileGet(filnr, byteByte, intNumScans)
                     byteChar = Chr(byteByte)
                     If UCase(byteChar) = "O" Then
@@ -210,6 +209,7 @@ Module Mala
 
         ' SampComp must run first, because Mala2SP sizes its loops from Sp_Samples.
         SampComp()
+        PublicSettings.Sp_SampleRate = (PublicSettings.Sp_Samples / (PublicSettings.Time_Range * 0.000000001))
         Mala2SP()
         PublicSettings.DConst = 6
         PublicSettings.Sp_Ch_N = 1

@@ -22,7 +22,7 @@ Module SensorsSoftword
             pat_fn = My.Computer.FileSystem.GetParentPath((OpenFileRealPath)) 'parent dir
             name_file_dt1 = LCase(My.Computer.FileSystem.GetName(OpenFileRealPath))
             name_file_hd = name_file_dt1.Replace("dt1", "hd")
-            Lcase_file_name = LCase(pat_fn & "\" & name_file_hd)
+            Lcase_file_name = pat_fn & "\" & name_file_hd
             OpenFileRealPath_hd = Lcase_file_name
         ' The HD header is looked for beside the data file, using the lowercased name with "dt1"
         ' replaced by "hd".

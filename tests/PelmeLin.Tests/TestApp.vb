@@ -31,11 +31,11 @@ Module TestApp
     End Function
 
     ''' <summary>Runs action; when a form of type T shows (a modal dialog), answer(form) is called on it.</summary>
-    Public Sub WhenShown(Of T As Form)(ByVal action As Action, ByVal answer As Action(Of T))
+    Public Sub WhenShown(Of T As Form)(ByVal action As Action, ByVal answer As Action(Of T), Optional ByVal messageBox As Boolean = False)
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse()
-                                       If TypeOf f Is T AndAlso f.Visible AndAlso f.Modal Then
+                                       If TypeOf f Is T AndAlso f.Visible AndAlso f.Modal AndAlso (f.GetType().Name = "MessageBoxForm") = messageBox Then
                                            timer.Stop()
                                            answer(DirectCast(f, T))
                                            Exit For
@@ -61,7 +61,7 @@ Module TestApp
         WhenShown(Of Form)(action, Sub(box)
                                        text = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)
                                        box.DialogResult = DialogResult.OK
-                                   End Sub)
+                                   End Sub, True)
         Return text
     End Function
 
