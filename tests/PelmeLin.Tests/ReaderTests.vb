@@ -19,6 +19,13 @@ Public Class ReaderTests
         w.Seek(offset, IO.SeekOrigin.Begin)
     End Sub
 
+    ''' <summary>Trace t's 64 samples as Int16.</summary>
+    Private Shared Sub WriteTrace(ByVal w As IO.BinaryWriter, ByVal t As Integer)
+        For k As Integer = 0 To 63
+            w.Write(Profiles.Value(t, k))
+        Next
+    End Sub
+
     Private Shared Function BigEndian(ByVal bytes() As Byte) As Byte()
         Array.Reverse(bytes)
         Return bytes
@@ -115,10 +122,7 @@ Public Class ReaderTests
         Return Create(name, 20 * (header + tag.Length + 128),
             Sub(w)
                 For t As Integer = 0 To 19
-                    At(w, t * (header + tag.Length + 128) + header) : w.Write(tag)
-                    For k As Integer = 0 To 63
-                        w.Write(Profiles.Value(t, k))
-                    Next
+                    At(w, t * (header + tag.Length + 128) + header) : w.Write(tag) : WriteTrace(w, t)
                 Next
             End Sub)
     End Function
@@ -172,10 +176,7 @@ Public Class ReaderTests
                 For t As Integer = 0 To 19
                     At(w, t * 256) : w.Write(CSng(t + 1)) : w.Write(CSng(t)) : w.Write(64.0F)
                     At(w, t * 256 + 20) : w.Write(2.0F) : w.Write(window) : At(w, t * 256 + 32) : w.Write(window)
-                    At(w, t * 256 + 128)
-                    For k As Integer = 0 To 63
-                        w.Write(Profiles.Value(t, k))
-                    Next
+                    At(w, t * 256 + 128) : WriteTrace(w, t)
                 Next
             End Sub)
     End Function
@@ -202,10 +203,7 @@ Public Class ReaderTests
                 At(w, 155) : w.Write(Encoding.ASCII.GetBytes("..  6.4000E-08"))
                 At(w, 173)
                 For t As Integer = 0 To 19
-                    w.Write(New Byte() {&H52, 0, 0, 0})
-                    For k As Integer = 0 To 63
-                        w.Write(Profiles.Value(t, k))
-                    Next
+                    w.Write(New Byte() {&H52, 0, 0, 0}) : WriteTrace(w, t)
                 Next
             End Sub)
         HoldsTraces(OpenOne(path), 0, 3)
