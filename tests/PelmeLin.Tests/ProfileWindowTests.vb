@@ -109,6 +109,8 @@ Public Class ProfileWindowTests
         Assert.Equal(2, PublicSettings.m_ChildFormNumber)
         Dim a As MainForm = wins.Single(Function(w) w.Text = "a.gsf")
         a.Activate()
+        Assert.Equal(20, PublicSettings.Sp_Amount)
+        PublicSettings.Sp_Amount = 0
         parent.CascadeToolStripMenuItem.PerformClick()
         Assert.Same(a, PublicSettings.SelectedFormTag)
         Assert.Equal(20, PublicSettings.Sp_Amount)
