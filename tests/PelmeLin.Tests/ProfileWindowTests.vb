@@ -69,6 +69,20 @@ Public Class ProfileWindowTests
     End Sub
 
     <Fact>
+    Public Sub StopHaltsARun()
+        Dim parent As MDIParent1 = TestApp.Main()
+        Dim win As MainForm = Profiles.Open(parent, Profiles.Gsf("run.gsf", 1600)).Single()
+        ' Stop is clicked while the run draws its first step
+        Dim clickStop As EventHandler = Sub() If win.HS.Value > 0 Then parent.tbStopG.PerformClick()
+        AddHandler win.HS.ValueChanged, clickStop
+        parent.tbFramG.PerformClick()
+        RemoveHandler win.HS.ValueChanged, clickStop
+        Assert.Equal(500, win.HS.Value)
+        Assert.True(parent.tbFramG.Enabled And parent.btnFirstG.Enabled)
+        CloseAll(parent)
+    End Sub
+
+    <Fact>
     Public Sub PictureClickShowsTraceTimeAndDistance()
         Dim parent As MDIParent1 = TestApp.Main()
         Dim win As MainForm = Profiles.Open(parent, Profiles.Gsf("click.gsf", 20)).Single()
