@@ -35,8 +35,8 @@ Module Mala
         'Makes the rad3 file as rad file the corresponding RAD-FIL to read from!
 
         files_in_folder = My.Computer.FileSystem.GetParentPath(PublicSettings.OpenFileRealPath)
-        ' The name is lower-cased; the folder keeps its case, which a file system other than Windows'
-        ' needs. Replace changes every "rd3" in the name, not only the extension.
+        ' The name is lower-cased; the folder keeps its case, as a case-sensitive file system needs.
+        ' Replace changes every "rd3" in the name, not only the extension.
         name_file_rd3 = LCase(My.Computer.FileSystem.GetName(PublicSettings.OpenFileRealPath))
         name_file_rd = name_file_rd3.Replace("rd3", "rad")
         SensorsSoftword.Lcase_file_name = files_in_folder & "\" & name_file_rd
