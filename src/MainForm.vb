@@ -405,10 +405,6 @@ Partial Public Class MainForm
         lblmin_y.Text = min_y
         lblBits.Text = Sp_bits
         lblTempSize.Text = Sp_Size
-        lblScansBscan.Text = ScansBscan
-        lblScansBscanGSkip.Text = ScansBscan
-        lblWigg.Text = BscWigg
-        lblAscan.Text = ShowAscan
         lblDconst.Text = DConst
         lblScMet.Text = SP_ScansMeter
         lblScanSec.Text = SP_ScansSecond
@@ -439,10 +435,7 @@ Partial Public Class MainForm
         txtText.Text = MDIParent1.TextBox1.Text
         lblPalette.Text = PalName
         lblTrN.Text = TrN
-        lblLST.Text = LSet
-        lblRST.Text = RSet
-        lblUn_dp.Text = Un_dp
-        lblW_a.Text = W_A : lblW_Spn.Text = W_Spn : lblW_ch.Text = W_Ch : lblAmWig.Text = AmWig
+        lblW_a.Text = W_A : lblW_Spn.Text = W_Spn : lblW_ch.Text = W_Ch
         lblSma.Text = CleanFile.SMa
 
         formatPal = PixelFormat.Format8bppIndexed
@@ -454,7 +447,7 @@ Partial Public Class MainForm
         mPoints_vert = New List(Of Point)
         mainFont = New Font("Arial", 7)
         SelColorCur = Color.Black
-        ShowProfile()
+        ChangeView()
         GetMarkersNoW()
         PublicSettings.SelectedFormTag = Me
         PublicSettings.Aktivate = True
@@ -581,7 +574,7 @@ Partial Public Class MainForm
         CreatBscan_Array()
     End Sub
 
-    ''' <summary>Takes the changed global view settings into this window and shows it anew.</summary>
+    ''' <summary>Takes the global view settings into this window and shows it anew (Load's too).</summary>
     Public Sub ChangeView()
         lblScansBscan.Text = ScansBscan
         lblScansBscanGSkip.Text = ScansBscan
