@@ -35,11 +35,11 @@ Module Mala
         'Makes the rad3 file as rad file the corresponding RAD-FIL to read from!
 
         files_in_folder = My.Computer.FileSystem.GetParentPath(PublicSettings.OpenFileRealPath)
-        ' The name is lower-cased; the folder keeps its case, as a case-sensitive file system needs.
-        ' Replace changes every "rd3" in the name, not only the extension.
+        ' The .rad is the folder's file of that name in any case. Replace changes every "rd3" in the
+        ' lower-cased name, not only the extension.
         name_file_rd3 = LCase(My.Computer.FileSystem.GetName(PublicSettings.OpenFileRealPath))
         name_file_rd = name_file_rd3.Replace("rd3", "rad")
-        SensorsSoftword.Lcase_file_name = files_in_folder & "\" & name_file_rd
+        SensorsSoftword.Lcase_file_name = SensorsSoftword.Companion(files_in_folder, name_file_rd)
 
         OpenFileRealPath_rd = SensorsSoftword.Lcase_file_name
 

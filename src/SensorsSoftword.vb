@@ -22,10 +22,10 @@ Module SensorsSoftword
             pat_fn = My.Computer.FileSystem.GetParentPath((OpenFileRealPath)) 'parent dir
             name_file_dt1 = LCase(My.Computer.FileSystem.GetName(OpenFileRealPath))
             name_file_hd = name_file_dt1.Replace("dt1", "hd")
-            Lcase_file_name = pat_fn & "\" & name_file_hd
+            Lcase_file_name = Companion(pat_fn, name_file_hd)
             OpenFileRealPath_hd = Lcase_file_name
-        ' The HD header is looked for beside the data file, using the lowercased name with "dt1"
-        ' replaced by "hd".
+        ' The HD header is looked for beside the data file, under the name with "dt1" replaced by
+        ' "hd", in any case.
         If IO.File.Exists(OpenFileRealPath_hd) = True Then
             HD_here = True
         Else
@@ -382,5 +382,15 @@ GB:     If elev <> 0 Then
 
     End Sub
 
+    ''' <summary>
+    ''' The file in folder whose name equals name ignoring case, as the file system the readers were
+    ''' written for finds it; folder\name when there is none.
+    ''' </summary>
+    Public Function Companion(ByVal folder As String, ByVal name As String) As String
+        For Each found As String In IO.Directory.GetFiles(folder)
+            If String.Compare(IO.Path.GetFileName(found), name, True) = 0 Then Return found
+        Next
+        Return folder & "\" & name
+    End Function
 
 End Module

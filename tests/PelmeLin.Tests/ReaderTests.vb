@@ -128,8 +128,8 @@ Public Class ReaderTests
     End Function
 
     <Fact>
-    Public Sub MalaFindsItsRadInAFolderWithCapitals()
-        Dim rd3 As String = Samples16("mala.rd3", 0, {})
+    Public Sub MalaFindsItsRadInAFolderWithCapitalsWhateverItsCase()
+        Dim rd3 As String = Samples16("DAT_0001.rd3", 0, {})
         IO.File.WriteAllText(IO.Path.ChangeExtension(rd3, ".rad"), "SAMPLES:64" & vbCrLf & "FREQUENCY:1000.000000" & vbCrLf & "DISTANCE INTERVAL:1.500000" & vbCrLf & "TIMEWINDOW:64.000000" & vbCrLf & "START POSITION:0.000000" & vbCrLf)
         Assert.NotEqual(rd3.ToLower(), rd3)
         Dim win As MainForm = OpenOne(rd3)
@@ -183,8 +183,9 @@ Public Class ReaderTests
 
     <Fact>
     Public Sub Dt1WithAndWithoutItsHd()
-        Dim withHd As String = Dt1("ss.dt1", 64)
-        IO.File.WriteAllText(IO.Path.ChangeExtension(withHd, ".hd"), "NUMBER OF TRACES   = 20" & vbCrLf & "NUMBER OF PTS/TRC  = 64" & vbCrLf & "TOTAL TIME WINDOW  = 64" & vbCrLf & "STARTING POSITION  = 0" & vbCrLf & "FINAL POSITION     = 10" & vbCrLf)
+        ' The upper-case .HD is found, and only it holds the time window
+        Dim withHd As String = Dt1("LINE01.DT1", 0)
+        IO.File.WriteAllText(IO.Path.ChangeExtension(withHd, ".HD"), "NUMBER OF TRACES   = 20" & vbCrLf & "NUMBER OF PTS/TRC  = 64" & vbCrLf & "TOTAL TIME WINDOW  = 64" & vbCrLf & "STARTING POSITION  = 0" & vbCrLf & "FINAL POSITION     = 10" & vbCrLf)
         For Each path In {withHd, Dt1("nohd.dt1", 64)}
             Dim win As MainForm = OpenOne(path)
             HoldsTraces(win, 0)
