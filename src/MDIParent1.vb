@@ -428,6 +428,8 @@ Partial Public Class MDIParent1
                     MenuStrip.Enabled = True
                     ToolStrip.Enabled = True
 
+                Else
+                    PublicSettings.m_ChildFormNumber = PublicSettings.m_ChildFormNumber - 1 ' no window: its slot is given back
                 End If
 
 

@@ -170,7 +170,7 @@ Public Class ReaderTests
         Next
     End Sub
 
-    Private Shared Function Dt1(ByVal name As String, ByVal window As Single) As String
+    Friend Shared Function Dt1(ByVal name As String, ByVal window As Single) As String
         Return Create(name, 20 * 256,
             Sub(w)
                 For t As Integer = 0 To 19
@@ -210,17 +210,6 @@ Public Class ReaderTests
         HoldsTraces(OpenOne(path), 0, 3)
         Assert.Equal(64, PublicSettings.Time_Range, 3)
         ProfileWindowTests.CloseAll(TestApp.Main())
-    End Sub
-
-    <Fact>
-    Public Sub ARejectedFileOpensNoWindowAndSaysSo()
-        Dim parent As MDIParent1 = TestApp.Main()
-        Dim opened() As MainForm = Nothing
-        Dim message As String = TestApp.MessageOf(Sub() opened = Profiles.Open(parent, Dt1("zero.dt1", 0)))
-        Assert.Equal("File corrupted!", message)
-        Assert.Empty(opened)
-        ' OpenFile counts the attempt as a window and nothing gives it back (left as it is)
-        PublicSettings.m_ChildFormNumber -= 1
     End Sub
 
 End Class
