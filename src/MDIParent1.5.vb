@@ -466,6 +466,7 @@ ErrorHandler:
 
     Private Sub RG_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RG.Click
         Registr.ShowDialog()
+        Registr.Dispose()
     End Sub
 
 End Class
