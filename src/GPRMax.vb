@@ -21,7 +21,7 @@ Module GPRMax
         FileClose(fileNum)
         Sp_Ch_N = 1
         ' Only a file whose first byte is hex 67 is read. Every other file is rejected.
-        If Hex(nchar) = "67" Then LittleEnd = True
+        LittleEnd = (Hex(nchar) = "67")
         If LittleEnd Then
             ReadHeder()
         Else
@@ -124,9 +124,8 @@ Module GPRMax
         Dim fileI As Long, Gate As Long, Position As Long
         fileI = 0
         Dim NotEn As Boolean = False
-        ' From here on any runtime error is skipped and execution continues with the next
-        ' statement.
-        On Error Resume Next
+        ' From here on any runtime error ends the load at ErrMax as a corrupted file.
+        On Error GoTo ErrMax
         With MDIParent1.PrBar
             .Minimum = 0
             .Maximum = Sp_Amount + 1
@@ -223,5 +222,14 @@ Module GPRMax
         MDIParent1.PrBar.Visible = False
         ' NotCorrupted is set to True only when loading was not stopped.
         If StopLoad = False Then NotCorrupted = True
+        Exit Sub
+ErrMax:
+        MsgBox("File corrupted!", MsgBoxStyle.Critical, "PelmeLin®")
+        NotCorrupted = False
+        MDIParent1.PrBar.Visible = False
+        MyTmpFile = ""
+        FileClose(ftfile)
+        FileClose(fmax)
+        If myFileStream IsNot Nothing Then myFileStream.Close()
     End Sub
 End Module

@@ -158,7 +158,7 @@ Module GSII
             BitsSam = 2
             ' Upper bound of DztDataArray, which holds exactly one scan of 2 bytes per sample.
             Array_size = NSp_Samp * 2 - 1 'it for DztDataArray()
-            Sp_Start = 1027
+            Sp_Start = 1025
         End If
     End Sub
 
@@ -345,9 +345,9 @@ Module GSII
         End If
         ReDim GeoDataArray(Sp_Samples)
         myFileStream = System.IO.File.OpenWrite(MyTmpFile)
-        ' Reads scans 0 to Sp_Amount - 2. MarkerArray is sized to Sp_Amount, so these indexes stay
+        ' Reads scans 0 to Sp_Amount - 1. MarkerArray is sized to Sp_Amount, so these indexes stay
         ' in range.
-        For rowIdx = 0 To Sp_Amount - 2
+        For rowIdx = 0 To Sp_Amount - 1
             ' Lets the form repaint the progress bar and process the stop request that sets
             ' StopLoad.
             System.Windows.Forms.Application.DoEvents()
@@ -361,13 +361,13 @@ Module GSII
             FileGet(MyFile1, DztDataArray, Start_byte)
             DZT2SP() 'DztDataArray 2 GeoDataArray
             ' The samples are already in the temp file at this point. Zeroing here changes only
-            ' GeoDataArray. 8-bit files carry the marker in sample 1, 16-bit files in sample 0.
+            ' GeoDataArray. 8-bit and 16-bit files both carry the marker in sample 1.
             If Sp_bits = 8 Then
                 MarkerArray(rowIdx) = GeoDataArray(1)
                 GeoDataArray(0) = 0
                 GeoDataArray(1) = 0
             Else
-                MarkerArray(rowIdx) = GeoDataArray(0)
+                MarkerArray(rowIdx) = GeoDataArray(1)
                 GeoDataArray(1) = 0
             End If
 
@@ -404,9 +404,10 @@ Module GSII
             End If
 
 
-            ' Counts how often each of the two candidate values appears in scans 1 to 10. The more
-            ' frequent one is taken as the ordinary value. If the counts tie, Markrs1and2 keeps 0.
-            For c = 1 To 10
+            ' Counts how often each of the two candidate values appears in scans 1 to 10, or to the
+            ' last scan of a shorter file. The more frequent one is taken as the ordinary value. If
+            ' the counts tie, Markrs1and2 keeps 0.
+            For c = 1 To Math.Min(10, UBound(MarkerArray) - 1)
                 If MarkerArray(c) = sngF Then Markr1 = Markr1 + 1
                 If MarkerArray(c) = sngFe Then Markr2 = Markr2 + 1
             Next
@@ -428,7 +429,7 @@ Module GSII
         End If
         SP_MarkerAm = RecMarker
         bufInt16_2 = 0
-        For a = 0 To Sp_Amount - 2
+        For a = 0 To Sp_Amount - 1
             ' Each scan takes (Sp_Samples + 4) * 4 bytes in the temp file: its samples plus the
             ' four padding Singles. This points at its first sample. For example, with 512 samples
             ' scan a starts at a * 2064 + 1.
@@ -457,6 +458,8 @@ Module GSII
 Error2:
         MsgBox("File corrupted!", MsgBoxStyle.Critical, "PelmeLin®")
         NotCorrupted = False
+        If myFileStream IsNot Nothing Then myFileStream.Close()
+        FileClose(File_out)
         Kill(MyTmpFile)
         MyTmpFile = ""
         FileClose(File_out)
@@ -507,7 +510,7 @@ Error2:
     Private Sub Sex2SP()
         Dim Sex12, Sex2 As Long
         Sex12 = 0
-        For Sex2 = 0 To Array_size - 2 Step 2
+        For Sex2 = 0 To Array_size - 1 Step 2
             'convert 2 bytes to GeoDataArray
             az = DztDataArray(Sex2)
             bz = DztDataArray(Sex2 + 1)

@@ -163,7 +163,7 @@ Module IDS
         Dim ind0, ind1 As Integer
 
         lll = zon_samples * 2
-        ReDim SingInt(zon_samples)
+        ReDim SingInt(zon_samples - 1)
 
         MDIParent1.PrBar.Minimum = 0
         MDIParent1.PrBar.Maximum = PublicSettings.Sp_Amount + 1
@@ -176,7 +176,7 @@ Module IDS
         FileOpen(ind1, PublicSettings.MyTmpFile, OpenMode.Binary)
 
         lb = 1
-        For j = 0 To PublicSettings.Sp_Amount - 2
+        For j = 0 To PublicSettings.Sp_Amount - 1
             ' DoEvents lets a UI action set StopLoad between traces. Traces already written stay
             ' in the temp file.
             Application.DoEvents()
@@ -187,7 +187,8 @@ Module IDS
             i1 = StartByte + (lll + 4) * j
             FileGet(ind0, SingInt, i1)
 
-            ReDim PublicSettings.GeoDataArray(PublicSettings.Sp_Samples)
+            ' Sp_Samples + 4 Singles, so the FilePut below writes a whole record, padding included.
+            ReDim PublicSettings.GeoDataArray(PublicSettings.Sp_Samples + 3)
             For der = 0 To (PublicSettings.Sp_Samples - 1)
                 ss = SingInt(der)
                 PublicSettings.GeoDataArray(der) = ss

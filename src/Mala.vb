@@ -242,9 +242,9 @@ Module Mala
 
         Dim I_pos As Long = 0
         On Error GoTo Err1
-        ' Example: 1,024,000 bytes with 512 samples give 1000 scans. The loop below writes
-        ' Sp_Amount - 1 of them.
-        PublicSettings.Sp_Amount = (PublicSettings.Sp_Size / (PublicSettings.Sp_Samples * 2))
+        ' Scans are malo_samples long in the file. Example: 1,024,000 bytes with 512 samples give
+        ' 1000 scans, and the loop below writes all of them.
+        PublicSettings.Sp_Amount = (PublicSettings.Sp_Size / (malo_samples * 2))
 
         With MDIParent1.PrBar
             .Minimum = 0
@@ -265,7 +265,7 @@ Module Mala
         Dim i, j As Long
         Dim SunMala As Single
 
-        For i = 0 To PublicSettings.Sp_Amount - 2
+        For i = 0 To PublicSettings.Sp_Amount - 1
             ' Keeps the form responsive so StopLoad can be set mid-load. A stop leaves a partial
             ' temp file and leaves NotCorrupted unchanged.
             Application.DoEvents()
@@ -313,6 +313,7 @@ Err1:
         ' corrupted.
         PublicSettings.MyTmpFile = ""
         FileClose(FilN)
+        If myFileStream IsNot Nothing Then myFileStream.Close()
 
     End Sub
     ''' <summary>

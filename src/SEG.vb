@@ -389,7 +389,8 @@ Module SEG
     End Sub
 
     ''' <summary>
-    ''' Chooses a reader by format code: 3 is 16-bit integer, 1 and 5 go through DoFormat1.
+    ''' Chooses a reader by format code: 3 is 16-bit integer, 1 (IBM) and 5 (IEEE) go through
+    ''' DoFormat1.
     ''' </summary>
     Private Sub Segy2SP()
         ' Any error jumps to the end label and leaves without a message.
@@ -492,7 +493,7 @@ Segy2SP_Error:
         Dim SampByteSize As Long
 
         SampBitSize = Samples * 2
-        ReDim SingInt(Samples)
+        ReDim SingInt(Samples - 1)
         '   got here in short numbers
         MDIParent1.PrBar.Minimum = 0
         MDIParent1.PrBar.Maximum = Sp_Amount + 1
@@ -506,7 +507,7 @@ Segy2SP_Error:
 
         PutPos = 1
 
-        Sp_Amount = Fix(Sp_Size - StartByte) / ((Sp_Samples) + 240)
+        Sp_Amount = Fix(Sp_Size - 3600) / ((Samples * 2) + 240)
 
         dlgImportFile.PB.Maximum = Sp_Amount
         dlgImportFile.PB.Value = 0
@@ -528,16 +529,17 @@ Segy2SP_Error:
             MDIParent1.PrBar.Value = K + 1
             Seek = StartByte + ((SampBitSize + 240) * K)
             CheckSpace = Seek + (Samples * 2)
-            ' Stops at the first trace whose samples would reach the end of the file, and sets
-            ' Sp_Amount to the number of traces reached.
-            If CheckSpace >= Sp_Size Then
-                Sp_Amount = K + 1
+            ' Stops at the first trace whose samples would pass the end of the file, and sets
+            ' Sp_Amount to the number of traces written.
+            If CheckSpace > Sp_Size + 1 Then
+                Sp_Amount = K
                 Exit For
             End If
 
             FileGet(Inx1, SingInt, Seek)
 
-            ReDim GeoDataArray(Sp_Samples)
+            ' Sp_Samples + 4 Singles, so the FilePut below writes a whole record, padding included.
+            ReDim GeoDataArray(Sp_Samples + 3)
             For K1 As Long = 0 To Sp_Samples - 1 'pull in the data points
                 Tmp_Val = SingInt(K1)
 
@@ -566,7 +568,7 @@ Segy2SP_Error:
         FileClose(Inx2)
 
         MaxB_y = Fix(FilesMax)
-        min_y = Fix(FilesMax)
+        min_y = Fix(FilesMin)
         If MaxB_y >= 33000 Then
             MaxB_y = 32767
             min_y = 32767
@@ -611,7 +613,7 @@ Segy2SP_Error:
 
         myFileStream = File.OpenWrite(MyTmpFile)
 
-        Sp_Amount = (FLen - 3600 - 240) / ((Sp_Samples * 4) + 240)
+        Sp_Amount = (FLen - 3600) / ((Sp_Samples * 4) + 240)
 
         MDIParent1.PrBar.Minimum = 0
         MDIParent1.PrBar.Maximum = Sp_Amount + 1
@@ -643,7 +645,7 @@ Segy2SP_Error:
         If SegDistance > 0 Then SP_ScansMeter = Sp_Amount / SegDistance
 
         ' The loop bound goes one past the estimated count. The CheckSpace test ends the loop at
-        ' the first trace that does not fit.
+        ' the first trace that does not fit, and Sp_Amount becomes the number written.
         For K = 0 To Sp_Amount
             Application.DoEvents()
             If StopLoad Then
@@ -660,8 +662,8 @@ Segy2SP_Error:
             Seek = StartByte + ((NSp_Samp + 240) * K)
             ShInd = 0
             CheckSpace = Seek + ((Samples * 4))
-            If CheckSpace >= FLen Then
-                Sp_Amount = K + 1
+            If CheckSpace > FLen + 1 Then
+                Sp_Amount = K
                 Exit For
             End If
 
@@ -670,6 +672,8 @@ Segy2SP_Error:
 
             For J = 0 To UBound(SingByte1) Step 4 'get the cell value from single precision floating point
                 ByteIndex = J
+                ' Format 5 is IEEE, already in the machine's byte order.
+                If DataFormat = 5 Then BAToSingle(SingByte1, J) : Continue For
                 ' Reverses each 4-byte word so the sign and exponent byte comes first, which is
                 ' the order IBM_convertor expects.
                 SingByte(ByteIndex) = SingByte1(ByteIndex + 3)
@@ -753,7 +757,7 @@ Segy2SP_Error:
 
         myFileStream = File.OpenWrite(MyTmpFile)
 
-        Sp_Amount = (FLen - 3600 - 240) / ((Sp_Samples * 4) + 240)
+        Sp_Amount = (FLen - 3600) / ((Sp_Samples * 4) + 240)
 
         MDIParent1.PrBar.Minimum = 0
         MDIParent1.PrBar.Maximum = Sp_Amount + 1
@@ -772,7 +776,7 @@ Segy2SP_Error:
         Seek = StartByte + ((NSp_Samp + 240) * (Sp_Amount - 1) - 240 + 80)
         Dim Temp_Dist As Integer, Distance As Integer
         FileGet(Inx1, Temp_Dist, Seek)
-        Distance = Temp_Dist
+        Distance = System.Net.IPAddress.NetworkToHostOrder(Temp_Dist)
         SegDistance = Distance
 
         If SegDistance <= 0 Then SP_ScansMeter = 0
@@ -795,8 +799,8 @@ Segy2SP_Error:
             Seek = StartByte + ((NSp_Samp + 240) * K)
             ShInd = 0
             CheckSpace = Seek + ((Samples * 4))
-            If CheckSpace >= FLen Then
-                Sp_Amount = K + 1
+            If CheckSpace > FLen + 1 Then
+                Sp_Amount = K
                 Exit For
             End If
 
@@ -873,7 +877,7 @@ Segy2SP_Error:
 
         myFileStream = File.OpenWrite(MyTmpFile)
 
-        Sp_Amount = (FLen - 3600 - 240) / ((Sp_Samples * 4) + 240)
+        Sp_Amount = (FLen - 3600) / ((Sp_Samples * 4) + 240)
 
         MDIParent1.PrBar.Minimum = 0
         MDIParent1.PrBar.Maximum = Sp_Amount + 1
@@ -888,7 +892,8 @@ Segy2SP_Error:
             n = n - 1
         Next K
         SP_ScansMeter = 0
-        ReDim GeoDataArray(Sp_Samples)
+        ' Room for all Samples values decoded from a trace; only Sp_Samples are written.
+        ReDim GeoDataArray(Samples)
         For K = 0 To Sp_Amount
             Application.DoEvents()
             If StopLoad Then
@@ -898,8 +903,8 @@ Segy2SP_Error:
             Seek = StartByte + ((NSp_Samp + 240) * K)
             ShInd = 0
             CheckSpace = Seek + ((Samples * 4))
-            If CheckSpace >= FLen Then
-                Sp_Amount = K + 1
+            If CheckSpace > FLen + 1 Then
+                Sp_Amount = K
                 Exit For
             End If
             FileGet(Inx1, SingByte, Seek)
@@ -976,7 +981,7 @@ Segy2SP_Error:
         Dim SampMaxIndex As Short
 
 
-        StartByte = 3840 + 2
+        StartByte = 3840 + 1
         SampMaxIndex = Samples - 1
         SampByteSize = (Samples * 2) - 1
         NSp_Samp = Samples * 2
@@ -999,11 +1004,11 @@ Segy2SP_Error:
         Dim PutPos As Long
         PutPos = 1
 
-        Sp_Amount = Fix(Sp_Size - StartByte) / ((Sp_Samples) + 240)
+        Sp_Amount = Fix(Sp_Size - 3600) / ((Samples * 2) + 240)
 
         SP_ScansMeter = 0
 
-        For K = 0 To 2
+        For K = 0 To Sp_Amount - 1
             Application.DoEvents()
             If StopLoad Then
                 Exit For
@@ -1011,8 +1016,8 @@ Segy2SP_Error:
             MDIParent1.PrBar.Value = K
             Seek = StartByte + ((NSp_Samp + 240) * K)
             CheckSpace = Seek + (Samples * 2)
-            If CheckSpace >= Sp_Size Then
-                Sp_Amount = K + 1
+            If CheckSpace > Sp_Size + 1 Then
+                Sp_Amount = K
                 Exit For
             End If
 
@@ -1023,7 +1028,8 @@ Segy2SP_Error:
             Dim CalcLen As Integer
 
             For K1 = 0 To Sp_Samples - 1
-                SingVal = SingInt(K1)
+                ' The samples are stored high byte first.
+                SingVal = System.Net.IPAddress.NetworkToHostOrder(SingInt(K1))
                 bytMCONVAL = BitConverter.GetBytes(SingVal)
                 For lngLoop = 0 To 3
                     myFileStream.WriteByte(bytMCONVAL(lngLoop))
@@ -1054,7 +1060,7 @@ Segy2SP_Error:
         myFileStream.Close()
 
         MaxB_y = Fix(FilesMax)
-        min_y = Fix(FilesMax)
+        min_y = Fix(FilesMin)
         If MaxB_y >= 33000 Then
             MaxB_y = 32767
             min_y = 32767

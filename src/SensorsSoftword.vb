@@ -85,7 +85,7 @@ Module SensorsSoftword
             ' per sample at 21, time range at 33.
             FileGet(FF1, sg, 9)
             ss_samples = sg
-            ReDim SSArray(ss_samples)
+            ReDim SSArray(ss_samples - 1)
             SampComp()
             FileGet(FF1, sg, 33)
             Time_Range = sg
@@ -157,6 +157,7 @@ Module SensorsSoftword
         MDIParent1.FileNa.Text = My.Computer.FileSystem.GetName(OpenFileName)
         Dim s, FN1 As Long
         Dim i, j As Long
+        Dim SSBytes(ss_samples - 1) As Byte
         Dim FF1 As Integer
         FF1 = FreeFile()
         FileOpen(FF1, OpenFileRealPath, OpenMode.Binary, OpenAccess.Read)
@@ -164,7 +165,7 @@ Module SensorsSoftword
 
         s = 1
         dj = ss_samples * BitsSam + 128
-        For i = 0 To Sp_Amount - 2
+        For i = 0 To Sp_Amount - 1
             ' DoEvents lets the form repaint and handle input inside the loop, which is when
             ' StopLoad can change.
             Application.DoEvents()
@@ -173,9 +174,16 @@ Module SensorsSoftword
             ' StartByte 129 is the 1-based position just past the first trace header, so with
             ' 1128-byte traces the second trace's samples start at 129+1128 = 1257.
             FN1 = StartByte + dj * i
-            ' FileGet fills all ss_samples+1 Shorts of SSArray, and only the first Sp_Samples are
-            ' copied out below.
-            FileGet(FF1, SSArray, FN1)
+            ' FileGet fills all ss_samples values of SSArray, and only the first Sp_Samples are
+            ' copied out below. One-byte samples are centred on 128.
+            If BitsSam = 1 Then
+                FileGet(FF1, SSBytes, FN1)
+                For j = 0 To ss_samples - 1
+                    SSArray(j) = SSBytes(j) - 128
+                Next j
+            Else
+                FileGet(FF1, SSArray, FN1)
+            End If
 
             ReDim GeoDataArray(Sp_Samples)
             For j = 0 To Sp_Samples - 1
@@ -225,8 +233,7 @@ Err_:
         NotCorrupted = False
         MyTmpFile = ""
         FileClose(FF1)
-        myFileStream.Close()
-        myFileStream.Dispose()
+        If myFileStream IsNot Nothing Then myFileStream.Close() : myFileStream.Dispose()
     End Sub
     Dim myFileStream As System.IO.FileStream
     Dim lngLoop As Long, bytMCONVAL() As Byte, StartByte As Long = 129
@@ -253,7 +260,7 @@ Err_:
                     FileGet(FF1, Bytee1, pp)
                     acsArray = Chr(Bytee1)
                     If acsArray = "" Or IsNumeric(acsArray) = False Then
-                        Sp_Amount = line
+                        Sp_Amount = Val(line)
                         GoTo GG
                     End If
                     line = line & Chr(Bytee1)
@@ -271,7 +278,7 @@ GG:     ddd = Space(17)
                     FileGet(FF1, Bytee1, pp)
                     acsArray = Chr(Bytee1)
                     If acsArray = "" Or IsNumeric(acsArray) = False Then
-                        ss_samples = line : ReDim SSArray(ss_samples)
+                        ss_samples = Val(line) : ReDim SSArray(ss_samples - 1)
                         SampComp()
                         GoTo GA
                     End If
@@ -291,7 +298,7 @@ GA:
                     FileGet(FF1, Bytee1, pp)
                     acsArray = Chr(Bytee1)
                     If acsArray = "" Or IsNumeric(acsArray) = False Then
-                        Time_Range = line
+                        Time_Range = Val(line)
                         GoTo GAA
                     End If
                     line = line & Chr(Bytee1)

@@ -186,7 +186,7 @@ Module VelrorenFiles
         ReDim TrMarker(0)
         GSII.RecMarker = 0
         ' Same record range as the GSF_SP loop, so marker numbers line up with converted traces.
-        For j = 0 To Sp_Amount - 2
+        For j = 0 To Sp_Amount - 1
             Application.DoEvents()
             MDIParent1.PrBar.Value = j + 1
             ' Position 40 bytes before the samples of record j; e.g. 512 samples and j = 2 give
@@ -196,8 +196,9 @@ Module VelrorenFiles
             FileGet(I, Amp, until)
             If Amp = MarkerValue Then
                 ReDim Preserve TrMarker(ch)
-                ' Stored as j + 1; GSF_SP multiplies it by the temp trace stride.
-                TrMarker(ch) = j + 1
+                ' The marker word before record j marks trace j; GSF_SP multiplies it by the temp
+                ' trace stride.
+                TrMarker(ch) = j
 
                 GSII.RecMarker = GSII.RecMarker + 1
                 ch = ch + 1
@@ -250,7 +251,7 @@ Module VelrorenFiles
         Dim SngTMP As Single
 
 
-        For j = 0 To Sp_Amount - 2
+        For j = 0 To Sp_Amount - 1
             Application.DoEvents()
             ' StopLoad is only read here, so it must be False before the import starts or the loop
             ' ends at once; DoEvents above is what lets the Stop click arrive.
@@ -308,6 +309,7 @@ label1:
         MDIParent1.PrBar.Visible = False
         MyTmpFile = ""
         FileClose(I)
+        If myFileStream IsNot Nothing Then myFileStream.Close()
     End Sub
 
 End Module

@@ -29,7 +29,7 @@ Public Class PrintTests
         Assert.Single(pages)
         Using page As New Bitmap(pages(0))
             ' the middle row, landscape A4 with 1-inch margins: the page's 38 traces (the last of the
-            ' 39 in the temp file is not drawn) fill the width inside the margins, 20 white, 18 black
+            ' 39 from the start trace on is not drawn) fill the width inside the margins, 20 white, 18 black
             Dim row As Integer = page.Height \ 2
             Dim black() As Integer = Enumerable.Range(0, page.Width).Where(Function(x) page.GetPixel(x, row).GetBrightness() < 0.1).ToArray()
             Dim inch As Double = page.Width / 11.69

@@ -35,7 +35,7 @@ Module Profiles
                 Next
             Next
             For Each m As Integer In markers
-                w.Seek(1459 + (m - 1) * 168, IO.SeekOrigin.Begin) : w.Write(CShort(-32767))
+                w.Seek(1459 + m * 168, IO.SeekOrigin.Begin) : w.Write(CShort(-32767))   ' the 40 bytes before record m
             Next
         End Using
         Return path

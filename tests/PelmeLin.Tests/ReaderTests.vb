@@ -48,15 +48,17 @@ Public Class ReaderTests
             Function(r) Enumerable.Range(0, Math.Min(rec, bytes.Length - r * rec) \ 4).Select(Function(i) BitConverter.ToSingle(bytes, r * rec + i * 4)).ToArray()).ToArray()
     End Function
 
-    ''' <summary>19 records (the readers leave out the last trace), each samples first..63 of its trace.</summary>
-    Private Shared Sub HoldsTraces(ByVal win As MainForm, ByVal first As Integer, Optional ByVal pad As Integer = 4)
+    ''' <summary>A whole record for each of the 20 traces, samples first.. of its trace, then 4 zeros.</summary>
+    Private Shared Sub HoldsTraces(ByVal win As MainForm, ByVal first As Integer)
         Dim recs = Records(win)
-        Assert.Equal(19, recs.Length)
-        For t As Integer = 0 To 18
-            For k As Integer = first To 63
+        Dim samples As Integer = CInt(win.lblSampl.Text)
+        Assert.Equal(20, recs.Length)
+        Assert.Equal(20, PublicSettings.Sp_Amount)
+        For t As Integer = 0 To 19
+            For k As Integer = first To samples - 1
                 Assert.Equal(Profiles.Value(t, k), recs(t)(k), 3)   ' be5's decoder makes 0 into 2^-127
             Next
-            If t < 18 Then Assert.Equal(New Single(pad - 1) {}, recs(t).Skip(64 + 4 - pad).ToArray())
+            Assert.Equal(New Single(3) {}, recs(t).Skip(samples).ToArray())
         Next
     End Sub
 
@@ -66,16 +68,17 @@ Public Class ReaderTests
 
     <Fact>
     Public Sub GsfWithMarkers()
-        Dim win As MainForm = OpenOne(Profiles.Gsf("markers.gsf", 20, 5, 12))
+        Dim win As MainForm = OpenOne(Profiles.Gsf("markers.gsf", 20, 5, 12, 19))
         HoldsTraces(win, 1)
-        Assert.Equal(2, PublicSettings.SP_MarkerAm)
-        Assert.Equal({32767.0F, 32767.0F, CSng(Profiles.Value(4, 0))}, {Records(win)(5)(0), Records(win)(12)(0), Records(win)(4)(0)})
+        Assert.Equal(3, PublicSettings.SP_MarkerAm)
+        Assert.Equal({32767.0F, 32767.0F, 32767.0F, CSng(Profiles.Value(4, 0))}, {Records(win)(5)(0), Records(win)(12)(0), Records(win)(19)(0), Records(win)(4)(0)})
         Assert.Equal(50, PublicSettings.SP_ScansMeter)
         ProfileWindowTests.CloseAll(TestApp.Main())
     End Sub
 
-    Private Shared Function Dzt(ByVal name As String, ByVal eightBit As Boolean) As String
-        Return Create(name, 1024 + 20 * 64 * If(eightBit, 1, 2),
+    ''' <summary>Scans 5 and 12 (where there are) carry a marker word, the others normal.</summary>
+    Private Shared Function Dzt(ByVal name As String, ByVal eightBit As Boolean, Optional ByVal scans As Integer = 20, Optional ByVal normal As Integer = &H8000) As String
+        Return Create(name, 1024 + scans * 64 * If(eightBit, 1, 2),
             Sub(w)
                 At(w, 0) : w.Write(If(eightBit, &H7FFUS, &HFFUS)) : At(w, 4) : w.Write(64S) : w.Write(If(eightBit, 8S, 16S))
                 At(w, 10) : w.Write(32.0F) : w.Write(40.0F) : w.Write(0.5F) : w.Write(2.0F) : w.Write(64.0F)
@@ -84,13 +87,13 @@ Public Class ReaderTests
                 At(w, 128) : w.Write(CByte(2)) : At(w, 130) : w.Write(10.0F) : w.Write(20.0F)
                 At(w, 140) : w.Write(800.0F) : At(w, 146) : w.Write(100.0F) : At(w, 152) : w.Write(8.0F)
                 At(w, 900) : w.Write(Encoding.ASCII.GetBytes("DZT notes")) : At(w, 1024)
-                For t As Integer = 0 To 19
+                For t As Integer = 0 To scans - 1
                     For k As Integer = 0 To 63
                         Dim marker As Boolean = (t = 5 Or t = 12)
                         If eightBit Then
                             w.Write(CByte(If(k = 1, If(marker, 200, 128), k + 96)))
                         Else
-                            w.Write(CUShort(If(k = 1, If(marker, &HE800, &H8000), Profiles.Value(t, k) + 32768)))
+                            w.Write(CUShort(If(k = 1, If(marker, &HE800, normal), Profiles.Value(t, k) + 32768)))
                         End If
                     Next
                 Next
@@ -99,12 +102,14 @@ Public Class ReaderTests
 
     <Fact>
     Public Sub Dzt16And8BitWithMarkersGainAndText()
-        Dim win As MainForm = OpenOne(Dzt("t16.dzt", False))
+        ' a normal marker word other than 0x8000, so an unread scan would count as a marker
+        Dim win As MainForm = OpenOne(Dzt("t16.dzt", False, 20, &H8100))
         Dim recs = Records(win)
-        Assert.Equal(19, recs.Length)
-        Assert.Equal(CSng(Profiles.Value(3, 2)), recs(3)(1))
-        Assert.Equal(CSng(Profiles.Value(3, 63)), recs(3)(62))
-        Assert.Equal({0.0F, 32767.0F, 32767.0F}, {recs(4)(0), recs(5)(0), recs(12)(0)})
+        Assert.Equal(20, recs.Length)
+        Assert.Equal(CSng(Profiles.Value(3, 2)), recs(3)(2))
+        Assert.Equal(CSng(Profiles.Value(3, 63)), recs(3)(63))
+        Assert.Equal(CSng(Profiles.Value(19, 63)), recs(19)(63))
+        Assert.Equal({0.0F, 32767.0F, 32767.0F, 0.0F}, {recs(4)(0), recs(5)(0), recs(12)(0), recs(19)(0)})
         Assert.Equal(2, PublicSettings.SP_MarkerAm)
         Assert.Equal({2, 10.0F, 20.0F, 800, 100, 8.0F}, {GSII.RangeGainIndex, GSII.RGArray(1), GSII.RGArray(2), PublicSettings.LP_fr, PublicSettings.HP_fr, PublicSettings.Stacking})
         Assert.Equal("DZT notes", win.txtText.Text)
@@ -116,21 +121,32 @@ Public Class ReaderTests
         Assert.Equal({128.0F, 72.0F, 0.0F, 0.0F, 31.0F}, {recs(5)(0), recs(5)(1), recs(4)(0), recs(4)(1), recs(4)(63)})
         Assert.Equal(128, PublicSettings.MaxB_y)
         ProfileWindowTests.CloseAll(TestApp.Main())
+
+        ' fewer than the 10 scans that the normal marker word is counted over
+        win = OpenOne(Dzt("short.dzt", False, 8))
+        Assert.Equal(8, Records(win).Length)
+        Assert.Equal(1, PublicSettings.SP_MarkerAm)
+        ProfileWindowTests.CloseAll(TestApp.Main())
     End Sub
 
-    Private Shared Function Samples16(ByVal name As String, ByVal header As Integer, ByVal tag() As Byte) As String
-        Return Create(name, 20 * (header + tag.Length + 128),
+    ''' <summary>20 traces of the given samples, as Int16, with no header.</summary>
+    Private Shared Function Samples16(ByVal name As String, ByVal samples As Integer) As String
+        Return Create(name, 20 * 2 * samples,
             Sub(w)
+                At(w, 0)
                 For t As Integer = 0 To 19
-                    At(w, t * (header + tag.Length + 128) + header) : w.Write(tag) : WriteTrace(w, t)
+                    For k As Integer = 0 To samples - 1
+                        w.Write(Profiles.Value(t, k))
+                    Next
                 Next
             End Sub)
     End Function
 
     <Fact>
     Public Sub MalaFindsItsRadInAFolderWithCapitalsWhateverItsCase()
-        Dim rd3 As String = Samples16("DAT_0001.rd3", 0, {})
-        IO.File.WriteAllText(IO.Path.ChangeExtension(rd3, ".rad"), "SAMPLES:64" & vbCrLf & "FREQUENCY:1000.000000" & vbCrLf & "DISTANCE INTERVAL:1.500000" & vbCrLf & "TIMEWINDOW:64.000000" & vbCrLf & "START POSITION:0.000000" & vbCrLf)
+        ' 66 samples a trace, of which the first 64 are shown
+        Dim rd3 As String = Samples16("DAT_0001.rd3", 66)
+        IO.File.WriteAllText(IO.Path.ChangeExtension(rd3, ".rad"), "SAMPLES:66" & vbCrLf & "FREQUENCY:1000.000000" & vbCrLf & "DISTANCE INTERVAL:1.500000" & vbCrLf & "TIMEWINDOW:64.000000" & vbCrLf & "START POSITION:0.000000" & vbCrLf)
         Assert.NotEqual(rd3.ToLower(), rd3)
         Dim win As MainForm = OpenOne(rd3)
         HoldsTraces(win, 0)
@@ -140,17 +156,17 @@ Public Class ReaderTests
         ProfileWindowTests.CloseAll(TestApp.Main())
     End Sub
 
-    Private Shared Function SegY(ByVal name As String, ByVal format As Short, ByVal big As Boolean) As String
+    Private Shared Function SegY(ByVal name As String, ByVal format As Short, ByVal big As Boolean, ByVal samples As Short) As String
         Dim bytes As Integer = If(format = 3, 2, 4)
         Dim word = Function(v As Object) If(big, BigEndian(BitConverter.GetBytes(v)), BitConverter.GetBytes(v))
-        Return Create(name, 3600 + 20 * (240 + 64 * bytes),
+        Return Create(name, 3600 + 20 * (240 + samples * bytes),
             Sub(w)
-                At(w, 3216) : w.Write(word(1000S)) : At(w, 3220) : w.Write(word(64S)) : At(w, 3224) : w.Write(word(format)) : At(w, 3254) : w.Write(1S)
+                At(w, 3216) : w.Write(word(1000S)) : At(w, 3220) : w.Write(word(samples)) : At(w, 3224) : w.Write(word(format)) : At(w, 3254) : w.Write(1S)
                 For t As Integer = 0 To 19
-                    Dim start As Integer = 3600 + t * (240 + 64 * bytes)
-                    At(w, start + 80) : w.Write(word(95)) : At(w, start + 114) : w.Write(word(64S)) : w.Write(word(1000S))
+                    Dim start As Integer = 3600 + t * (240 + samples * bytes)
+                    At(w, start + 80) : w.Write(word(95)) : At(w, start + 114) : w.Write(word(samples)) : w.Write(word(1000S))
                     At(w, start + 240)
-                    For k As Integer = 0 To 63
+                    For k As Integer = 0 To samples - 1
                         Dim v As Short = Profiles.Value(t, k)
                         w.Write(If(format = 3, word(v), If(format = 1, word(Ibm(v)), word(CSng(v)))))
                     Next
@@ -159,33 +175,44 @@ Public Class ReaderTests
     End Function
 
     <Fact>
-    Public Sub SegYLittleEndianFormats3And1BigEndianFormats1And5()
-        For Each f In {New With {.Name = "le3.sgy", .Format = 3S, .Big = False}, New With {.Name = "le1.segy", .Format = 1S, .Big = False},
-                       New With {.Name = "be1.sgy", .Format = 1S, .Big = True}, New With {.Name = "be5.sgy", .Format = 5S, .Big = True}}
-            Dim win As MainForm = OpenOne(SegY(f.Name, f.Format, f.Big))
-            HoldsTraces(win, 0, If(f.Format = 3, 3, 4))
-            Assert.Equal(64, PublicSettings.Time_Range)
-            Assert.Equal(If(f.Format = 5, 32767, 3118), PublicSettings.MaxB_y)
+    Public Sub SegYFormats3_1And5InBothByteOrders()
+        ' be5 with 62 samples: all are decoded, the first 60 shown
+        For Each f In {New With {.Name = "le3.sgy", .Format = 3S, .Big = False, .Samples = 64S}, New With {.Name = "le1.segy", .Format = 1S, .Big = False, .Samples = 64S},
+                       New With {.Name = "le5.sgy", .Format = 5S, .Big = False, .Samples = 64S}, New With {.Name = "be3.sgy", .Format = 3S, .Big = True, .Samples = 64S},
+                       New With {.Name = "be1.sgy", .Format = 1S, .Big = True, .Samples = 64S}, New With {.Name = "be5.sgy", .Format = 5S, .Big = True, .Samples = 62S}}
+            Dim win As MainForm = OpenOne(SegY(f.Name, f.Format, f.Big, f.Samples))
+            HoldsTraces(win, 0)
+            Assert.Equal(f.Samples, PublicSettings.Time_Range)
+            Assert.Equal(If(f.Format = 5 And f.Big, 32767, 3119), PublicSettings.MaxB_y)
+            ' format 1 counts 20 traces over the last trace's group X, 95
+            If f.Format = 1 Then Assert.Equal(20 / 95.0F, PublicSettings.SP_ScansMeter, 4)
             ProfileWindowTests.CloseAll(TestApp.Main())
         Next
     End Sub
 
-    Friend Shared Function Dt1(ByVal name As String, ByVal window As Single) As String
-        Return Create(name, 20 * 256,
+    ''' <summary>20 traces with 128-byte headers, of 64 Int16 samples, or of bytes k + 96 when bytes is 1.</summary>
+    Friend Shared Function Dt1(ByVal name As String, ByVal window As Single, Optional ByVal bytes As Integer = 2) As String
+        Dim rec As Integer = 128 + 64 * bytes
+        Return Create(name, 20 * rec,
             Sub(w)
                 For t As Integer = 0 To 19
-                    At(w, t * 256) : w.Write(CSng(t + 1)) : w.Write(CSng(t)) : w.Write(64.0F)
-                    At(w, t * 256 + 20) : w.Write(2.0F) : w.Write(window) : At(w, t * 256 + 32) : w.Write(window)
-                    At(w, t * 256 + 128) : WriteTrace(w, t)
+                    At(w, t * rec) : w.Write(CSng(t + 1)) : w.Write(CSng(t)) : w.Write(64.0F)
+                    At(w, t * rec + 20) : w.Write(CSng(bytes)) : w.Write(window) : At(w, t * rec + 32) : w.Write(window)
+                    At(w, t * rec + 128)
+                    If bytes = 1 Then w.Write(Enumerable.Range(96, 64).Select(Function(b) CByte(b)).ToArray()) Else WriteTrace(w, t)
                 Next
             End Sub)
     End Function
 
+    Private Shared Function Hd(ByVal dt1 As String, ByVal extension As String) As String
+        IO.File.WriteAllText(IO.Path.ChangeExtension(dt1, extension), "NUMBER OF TRACES   = 20" & vbCrLf & "NUMBER OF PTS/TRC  = 64" & vbCrLf & "TOTAL TIME WINDOW  = 64" & vbCrLf & "STARTING POSITION  = 0" & vbCrLf & "FINAL POSITION     = 10" & vbCrLf)
+        Return dt1
+    End Function
+
     <Fact>
-    Public Sub Dt1WithAndWithoutItsHd()
+    Public Sub Dt1WithAndWithoutItsHdAndOneByteSamples()
         ' The upper-case .HD is found, and only it holds the time window
-        Dim withHd As String = Dt1("LINE01.DT1", 0)
-        IO.File.WriteAllText(IO.Path.ChangeExtension(withHd, ".HD"), "NUMBER OF TRACES   = 20" & vbCrLf & "NUMBER OF PTS/TRC  = 64" & vbCrLf & "TOTAL TIME WINDOW  = 64" & vbCrLf & "STARTING POSITION  = 0" & vbCrLf & "FINAL POSITION     = 10" & vbCrLf)
+        Dim withHd As String = Hd(Dt1("LINE01.DT1", 0), ".HD")
         For Each path In {withHd, Dt1("nohd.dt1", 64)}
             Dim win As MainForm = OpenOne(path)
             HoldsTraces(win, 0)
@@ -194,11 +221,17 @@ Public Class ReaderTests
             Assert.Equal(If(path = withHd, 2.0F, 20 / 19.0F), PublicSettings.SP_ScansMeter, 4)
             ProfileWindowTests.CloseAll(TestApp.Main())
         Next
+
+        ' one byte a sample, centred on 128
+        Dim recs = Records(OpenOne(Hd(Dt1("bytes.dt1", 0, 1), ".hd")))
+        Assert.Equal(20, recs.Length)
+        Assert.Equal({-32.0F, 0.0F, 31.0F, 0.0F}, {recs(19)(0), recs(19)(32), recs(19)(63), recs(19)(64)})
+        Assert.Equal(8, PublicSettings.Sp_bits)
+        ProfileWindowTests.CloseAll(TestApp.Main())
     End Sub
 
-    <Fact>
-    Public Sub IdsDt()
-        Dim path As String = Create("ids.dt", 2813,
+    Friend Shared Function Ids(ByVal name As String) As String
+        Return Create(name, 2813,
             Sub(w)
                 At(w, 120) : w.Write(New Byte() {&H20, &H48, &H15, &H4}) : At(w, 133) : w.Write(64)
                 At(w, 155) : w.Write(Encoding.ASCII.GetBytes("..  6.4000E-08"))
@@ -207,7 +240,11 @@ Public Class ReaderTests
                     w.Write(New Byte() {&H52, 0, 0, 0}) : WriteTrace(w, t)
                 Next
             End Sub)
-        HoldsTraces(OpenOne(path), 0, 3)
+    End Function
+
+    <Fact>
+    Public Sub IdsDt()
+        HoldsTraces(OpenOne(Ids("ids.dt")), 0)
         Assert.Equal(64, PublicSettings.Time_Range, 3)
         ProfileWindowTests.CloseAll(TestApp.Main())
     End Sub
