@@ -638,9 +638,9 @@ ErrHandler:
             ' saving.
             If openDialog1.FileName <> "" Then
                 Drive_Only = System.IO.Path.GetExtension(openDialog1.FileName)
-                ' An existing target is deleted before the extension is matched below, so each
-                ' writer starts with no file at that path.
-                If System.IO.File.Exists(openDialog1.FileName) = True Then
+                ' An existing target with one of the writers' extensions is deleted before the
+                ' extension is matched below, so each writer starts with no file at that path.
+                If System.IO.File.Exists(openDialog1.FileName) = True And Array.IndexOf({".gsf", ".dzt", ".8bits_dzt", ".rd3"}, LCase(Drive_Only)) >= 0 Then
                     Kill(openDialog1.FileName)
                 End If
 

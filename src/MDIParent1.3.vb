@@ -316,7 +316,7 @@ Partial Public Class MDIParent1
 
                     ' Stops before a read would pass the end of the file; Sp_Amount is then
                     ' recomputed from the copy's length.
-                    If Tmb_idx + (PublicSettings.Sp_Samples + 4) * 4 > LOF(file2save) Then Exit For
+                    If Tmb_idx + (PublicSettings.Sp_Samples + 4) * 4 > LOF(file2save) + 1 Then Exit For
                     FileGet(file2save, OFFSET_buffer, Tmb_idx)
 
 
@@ -335,6 +335,7 @@ Partial Public Class MDIParent1
                 FileGet(file2save32768, DA_Buffer, 1)
                 FileClose(file2save32768)
                 FileClose(file2save)
+                Kill(Output2)
             End If
 
             ' END TRY offset 32768 for 16bits S
@@ -455,8 +456,8 @@ Partial Public Class MDIParent1
                             End If
                         End If
 
-                        ' In this branch traces start at byte offset 1025 + ptr * HeaderAm.
-                        Page = 1024 + 2 + ptr * CLng(HeaderAm)
+                        ' As in the exact case, traces start at byte offset 1024 + ptr * HeaderAm.
+                        Page = 1024 + 1 + ptr * CLng(HeaderAm)
                         FilePut(filenum, CH_Buffer, Page)
                     Next ptr
                     ' Keeps the time per sample: padding 500 samples of a 50 ns range to 512
@@ -511,7 +512,7 @@ Partial Public Class MDIParent1
 
                         End If
 
-                        Page = 1024 + 2 + ptr * CLng(HeaderAm)
+                        Page = 1024 + 1 + ptr * CLng(HeaderAm)
                         FilePut(filenum, CH_Buffer, Page)
                     Next ptr
                     Me.pbSave.Visible = False
@@ -525,6 +526,7 @@ Partial Public Class MDIParent1
 
 
             FileClose(filenum)
+            Kill(Output)
             '_________________________________________________________________________________
             '_________________________________________________________________________________
             MsgBox("File saved")
@@ -537,9 +539,10 @@ Partial Public Class MDIParent1
 
         End If
         Exit Sub
-' Any error in the steps above ends here with a message, and the cursor and progress controls are
-' reset.
+' Any error in the steps above ends here with a message, the files are closed, and the cursor and
+' progress controls are reset.
 ErrHandler:
+        FileClose()
         MsgBox("File wasn't saved, please try again.")
         Me.Cursor = Cursors.Default
         Me.pbSave.Visible = False

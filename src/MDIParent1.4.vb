@@ -322,7 +322,7 @@ Partial Public Class MDIParent1
                                     DAbyte(1) = 100
                                 End If
                             End If
-                            offst = 1026 + (k * p)
+                            offst = 1025 + (k * p)
                             FilePut(init, DAbyte, offst, False)
                         Next k
 
@@ -368,7 +368,7 @@ Partial Public Class MDIParent1
                                     DAbyte(1) = 100
                                 End If
                             End If
-                            offst = 1026 + (k * p)
+                            offst = 1025 + (k * p)
                             FilePut(init, DAbyte, offst, False)
                         Next k
                         pbSave.Visible = False
@@ -415,8 +415,9 @@ Partial Public Class MDIParent1
                         For l = 0 To Sp_Samples - 4
                             ds = (Sp_Samples + 4) * k + l
                             ' The 16-bit samples are shifted by 32768. Anything at or above 65535
-                            ' is stored as 65535.
+                            ' is stored as 65535, and anything below 0 as 0.
                             INDX = Round(DA(CInt(ds)) + 32768)
+                            If INDX < 0 Then INDX = 0
                             If INDX >= 65535 Then
                                 sh = 65535
                             Else
@@ -478,6 +479,7 @@ Partial Public Class MDIParent1
                             For l = 0 To Sp_Samples - 4
                                 ds = (Sp_Samples + 4) * k + l
                                 INDX = Round(DA(CInt(ds)) + 32768)
+                                If INDX < 0 Then INDX = 0
                                 If INDX >= 65535 Then
                                     sh = 65535
                                 Else
@@ -524,6 +526,7 @@ Partial Public Class MDIParent1
                             For l = 0 To p - 4
                                 ds = (Sp_Samples + 4) * k + l
                                 INDX = Round(DA(CInt(ds)) + 32768)
+                                If INDX < 0 Then INDX = 0
                                 If INDX >= 65535 Then
                                     sh = 65535
                                 Else
@@ -566,6 +569,7 @@ Partial Public Class MDIParent1
         Exit Sub
 
 100:
+        FileClose()
         MsgBox("File wasn't saved, please try again.")
 
         Cursor = Cursors.Default

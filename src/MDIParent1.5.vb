@@ -24,7 +24,7 @@ Partial Public Class MDIParent1
         newfile = PathFile.Replace(".rd3", ".rad")
         AsciData1 = PathFile.Replace(".rd3", ".mrk")
         n1 = FreeFile()
-        FileOpen(n1, newfile, OpenMode.Append)
+        FileOpen(n1, newfile, OpenMode.Output)
         ' Time_Range is taken in nanoseconds, so Fdisc is seconds per sample and RFreq is in MHz.
         ' With 100 ns and 512 samples, Fdisc is about 1.95e-10 s and RFreq is 5120.
         Fdisc = Time_Range * 0.000000001 / Sp_Samples
@@ -94,7 +94,7 @@ Partial Public Class MDIParent1
             XBak = (MaxB) * (Sp_Samples + 4) * 4 + 1
             ' A record that is cut short ends the loop quietly, so fewer traces are written and no
             ' error is raised.
-            If XBak + (Sp_Samples + 4) * 4 > LOF(n2) Then Exit For
+            If XBak + (Sp_Samples + 4) * 4 > LOF(n2) + 1 Then Exit For
 
             FileGet(n2, AasciData, XBak)
 
@@ -127,6 +127,7 @@ Partial Public Class MDIParent1
         pbSave.Visible = False
         Exit Sub
 ErrorHandle:
+        FileClose(n1, n2)
         MsgBox("File wasn't saved, please try again.")
         Me.Cursor = Cursors.Default
         pbSave.Visible = False
@@ -159,7 +160,8 @@ ErrorHandle:
         ' stored time holds other characters; the text is always 19 characters long.
         CreatedTime = MyDate.ToString("MM/dd/yyyy HH/mm/ss")
 
-        gip = 1
+        ' Trace m starts at byte 1500 + m * (Sp_Samples * 2 + 40), where the reader takes it.
+        gip = 0
         SelectedFormTag = Me.ActiveMdiChild
         If TypeOf SelectedFormTag Is MainForm Then
             MyChild = CType(SelectedFormTag, MainForm)
@@ -170,7 +172,7 @@ ErrorHandle:
             n1 = FreeFile()
             FileOpen(n1, MyTmpFile, OpenMode.Binary)
             sStr = Sp_Samples + 4
-            ReDim AasciData(sStr)
+            ReDim AasciData(sStr - 1)
             MaxSamples = gprSamples + 20
             ReDim BbScans(MaxSamples)
 
@@ -273,7 +275,7 @@ ErrorHandle:
 
             pbSave.Value = MaxB
             XBak = (MaxB) * (Sp_Samples + 4) * 4 + 1
-            If XBak + (Sp_Samples + 4) * 4 > LOF(n1) Then Exit For
+            If XBak + (Sp_Samples + 4) * 4 > LOF(n1) + 1 Then Exit For
 
             FileGet(n1, AasciData, XBak)
             ' Element 0 of a temp record serves as the marker flag, and a value equal to MaxB_y
@@ -312,7 +314,7 @@ ErrorHandle:
         If SP_MarkerAm = 0 Then GoTo L_23
 
         For MaxB = 0 To Sp_Amount - 1
-            XBak = MaxB + 1
+            XBak = MaxB
             If SaveMarkers(XBak) = 1 Then
                 ' Each trace takes Sp_Samples + 20 shorts, so Sp_Samples * 2 + 40 bytes. With 512
                 ' samples, trace 3 gives 1500 + 1064 * 3 = 4692, and the marker goes 40 bytes
@@ -334,7 +336,9 @@ L_23:
         Me.Cursor = Cursors.Default
         Exit Sub
 ErrorHandle:
+        FileClose(n1, n2)
         MsgBox("File wasn't saved, please try again.")
+        Me.Cursor = Cursors.Default
         pbSave.Visible = False
     End Sub
 

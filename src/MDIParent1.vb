@@ -52,17 +52,20 @@ Partial Public Class MDIParent1
 
         ' For a read-only source, a copy is made in the startup folder and its read-only flag is
         ' cleared. Readers then go through OpenFileRealPath, which points at the copy instead of
-        ' the original.
+        ' the original. When the copy cannot be made, the readers read the original.
         If TmpFileInf.IsReadOnly Then
-            PublicSettings.FileReadOnlyCopy = PublicSettings.APDataPath & "copy.sp"
+            PublicSettings.FileReadOnlyCopy = PublicSettings.APDataPath & "\copy.sp"
             Try
                 File.Copy(PublicSettings.OpenFileName, PublicSettings.FileReadOnlyCopy, True)
             Catch ex As Exception
+                PublicSettings.FileReadOnlyCopy = ""
             End Try
 
-            Dim Tmpfileinf2 As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(PublicSettings.FileReadOnlyCopy)
-            Tmpfileinf2.IsReadOnly = False
-            PublicSettings.OpenFileRealPath = PublicSettings.FileReadOnlyCopy
+            If PublicSettings.FileReadOnlyCopy <> "" Then
+                Dim Tmpfileinf2 As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(PublicSettings.FileReadOnlyCopy)
+                Tmpfileinf2.IsReadOnly = False
+                PublicSettings.OpenFileRealPath = PublicSettings.FileReadOnlyCopy
+            End If
         End If
 
         ''' Read GSII files
@@ -276,6 +279,8 @@ Partial Public Class MDIParent1
                 PublicSettings.MaxB_y = 0
                 PublicSettings.min_y = 0
                 PublicSettings.Time_Range = 0
+                ' Each file starts uncorrupted unless Stop has ended the whole selection.
+                If Not PublicSettings.StopLoad Then PublicSettings.NotCorrupted = True
                 tbStop.Visible = True
                 ' DoEvents lets the stop button appear before the read blocks the UI thread.
                 Application.DoEvents()
@@ -408,9 +413,8 @@ Partial Public Class MDIParent1
                     Call IDS.Read_IDS_files()
                 End If
 
-                ' NotCorrupted is set True only once, before the loop. After one file clears it, a
-                ' later file in the same selection opens a window only if its reader sets it back
-                ' to True.
+                ' A file that a reader rejects clears NotCorrupted; the next file of the selection
+                ' starts with it set again, unless Stop was pressed.
                 If PublicSettings.NotCorrupted = True Then
                     PublicSettings.AktivForm = New MainForm
 
