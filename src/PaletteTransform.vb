@@ -32,23 +32,25 @@ Module PaletteTransform
     Private OpenPalName As String
     Public HederArray(24) As Byte
     Public LastStepIndex As Short
+    ''' <summary>The palette file that the colour routines write to; DoGradient and GetColors set it.</summary>
+    Public FileNum_PT As Integer
 
     Public Sub Colors_Fun()
         Dim Color As Byte
         Dim J As Short
-        ' Writes to file number 1 whatever number the caller got from FreeFile. Fills every entry
-        ' from StartByte to the end with the new colour.
-        For J = StartByte To 1049 Step 4
+        ' Writes to file FileNum_PT. Fills every entry from StartByte to entry 255 with the new
+        ' colour.
+        For J = StartByte To 1045 Step 4
             Color = NewColorR
-            FilePut(1, Color, J)
+            FilePut(FileNum_PT, Color, J)
         Next
-        For J = StartByte + 1 To 1049 Step 4
+        For J = StartByte + 1 To 1046 Step 4
             Color = NewColorG
-            FilePut(1, Color, J)
+            FilePut(FileNum_PT, Color, J)
         Next
-        For J = StartByte + 2 To 1049 Step 4
+        For J = StartByte + 2 To 1047 Step 4
             Color = NewColorB
-            FilePut(1, Color, J)
+            FilePut(FileNum_PT, Color, J)
         Next
     End Sub
 
@@ -56,7 +58,7 @@ Module PaletteTransform
     ''' Writes a linear ramp per channel from the Last colour towards the New colour over stepN
     ''' entries, starting at StartByte and running on to the end of the file. The ramp keeps going
     ''' past the target until the next call overwrites the tail from its own StartByte, so colours
-    ''' must be handled in ascending order. Writes to file number 1.
+    ''' must be handled in ascending order. Writes to file FileNum_PT.
     ''' </summary>
     Public Sub TwoColors_Fun()
         Dim Color As Byte
@@ -72,9 +74,9 @@ Module PaletteTransform
             ' Step1 infinite, so after the first entry the channel jumps to 0 or 255.
             Step1 = CSng(colorGrad / stepN)
             gradp = LastColorR
-            For J = StartByte To 1052 Step 4
+            For J = StartByte To 1045 Step 4
                 Color = Math.Round(gradp)
-                FilePut(1, Color, J)
+                FilePut(FileNum_PT, Color, J)
                 ' The clamp keeps gradp within 0..255; assigning a rounded value outside that
                 ' range to the Byte Color throws an overflow error.
                 If gradp - Step1 < 0 Then
@@ -88,9 +90,9 @@ Module PaletteTransform
             colorGrad = NewColorR - LastColorR
             Step1 = CSng(colorGrad / stepN)
             gradp = LastColorR
-            For J = StartByte To 1052 Step 4
+            For J = StartByte To 1045 Step 4
                 Color = Math.Round(gradp)
-                FilePut(1, Color, J)
+                FilePut(FileNum_PT, Color, J)
                 If gradp + Step1 > 255 Then
                     gradp = 255
                 Else
@@ -100,9 +102,9 @@ Module PaletteTransform
         End If
         ' Equal channels involve no division, so a stepN of 0 has no effect here.
         If LastColorR = NewColorR Then
-            For J = StartByte To 1052 Step 4
+            For J = StartByte To 1045 Step 4
                 Color = LastColorR
-                FilePut(1, Color, J)
+                FilePut(FileNum_PT, Color, J)
             Next
         End If
         'FINE YELLOW
@@ -110,10 +112,10 @@ Module PaletteTransform
             colorGrad = LastColorG - NewColorG
             Step1 = CSng(colorGrad / stepN)
             gradp = LastColorG
-            ' Green stops at 1046 and blue at 1047, the green and blue bytes of entry 255.
+            ' Red stops at 1045, green at 1046 and blue at 1047, the bytes of entry 255.
             For J = StartByte + 1 To 1046 Step 4
                 Color = Math.Round(gradp)
-                FilePut(1, Color, J)
+                FilePut(FileNum_PT, Color, J)
                 If gradp - Step1 < 0 Then
                     gradp = 0
                 Else
@@ -127,7 +129,7 @@ Module PaletteTransform
             gradp = LastColorG
             For J = StartByte + 1 To 1046 Step 4
                 Color = Math.Round(gradp)
-                FilePut(1, Color, J)
+                FilePut(FileNum_PT, Color, J)
                 If gradp + Step1 > 255 Then
                     gradp = 255
                 Else
@@ -138,7 +140,7 @@ Module PaletteTransform
         If LastColorG = NewColorG Then
             For J = StartByte + 1 To 1046 Step 4
                 Color = LastColorG
-                FilePut(1, Color, J)
+                FilePut(FileNum_PT, Color, J)
             Next
         End If
         'FINE GREEN
@@ -148,7 +150,7 @@ Module PaletteTransform
             gradp = LastColorB
             For J = StartByte + 2 To 1047 Step 4
                 Color = Math.Round(gradp)
-                FilePut(1, Color, J)
+                FilePut(FileNum_PT, Color, J)
                 If gradp - Step1 < 0 Then
                     gradp = 0
                 Else
@@ -163,7 +165,7 @@ Module PaletteTransform
             gradp = LastColorB
             For J = StartByte + 2 To 1047 Step 4
                 Color = Math.Round(gradp)
-                FilePut(1, Color, J)
+                FilePut(FileNum_PT, Color, J)
                 If gradp + Step1 > 255 Then
                     gradp = 255
                 Else
@@ -174,7 +176,7 @@ Module PaletteTransform
         If LastColorB = NewColorB Then
             For J = StartByte + 2 To 1047 Step 4
                 Color = LastColorB
-                FilePut(1, Color, J)
+                FilePut(FileNum_PT, Color, J)
             Next
         End If
     End Sub
@@ -274,8 +276,8 @@ Module PaletteTransform
             PosIndPal(11) = 230
             PosIndPal(12) = 238
             PosIndPal(13) = 244
-            PosIndPal(14) = 290
-            PosIndPal(15) = 294
+            PosIndPal(14) = 250
+            PosIndPal(15) = 254
             PosIndPal(16) = 296
         End If
         If PublicSettings.TrN = 5 Then
@@ -399,18 +401,18 @@ Module PaletteTransform
         Dim ColorP As Byte
         Dim J As Short
         ' Fills every entry with colour 0; the ramps start at StartBY(0), so the first half band
-        ' keeps this colour. Writes to file number 1.
-        For J = 25 To 1052 Step 4
+        ' keeps this colour. Writes to file FileNum_PT.
+        For J = 25 To 1045 Step 4
             ColorP = R_Array(0)
-            FilePut(1, ColorP, J)
+            FilePut(FileNum_PT, ColorP, J)
         Next
-        For J = 26 To 1052 Step 4
+        For J = 26 To 1046 Step 4
             ColorP = G_Array(0)
-            FilePut(1, ColorP, J)
+            FilePut(FileNum_PT, ColorP, J)
         Next
-        For J = 27 To 1052 Step 4
+        For J = 27 To 1047 Step 4
             ColorP = B_Array(0)
-            FilePut(1, ColorP, J)
+            FilePut(FileNum_PT, ColorP, J)
         Next
     End Sub
     Public Sub GetColors()
@@ -426,11 +428,11 @@ Module PaletteTransform
         FileOpen(openfile, OpenPalName, OpenMode.Binary)
 
         ' The 16 source colours sit 64 bytes (16 entries) apart; here the last one is read from
-        ' byte 985, the first entry of its band. IndexPal is reset to 16, so the stepN sums below
-        ' use 16-entry bands whatever FillArray_PT set, while StartBY keeps its values.
+        ' byte 985, the first entry of its band. IndexPal takes the band widths of FillArray_PT's
+        ' curve, as StartBY does, so the stepN sums below match the start bytes.
         For indx = 0 To 15 Step 1
             ColorSelected(indx) = 1
-            IndexPal(indx) = 16
+            IndexPal(indx) = PosIndPal(indx + 1) - PosIndPal(indx)
             addrr = 25 + (64 * indx)
             FileGet(openfile, Color, addrr)
             R_Array(indx) = Color
@@ -449,9 +451,10 @@ Module PaletteTransform
         If PublicSettings.PCA = 256 Then
             'aprire palette selezionata coleusato e fare la media
             Dim help As Short
-            ' Reopens the file under the same openfile number; the ramps write to file number 1.
+            ' Reopens the file under the same openfile number, which the ramps write to.
             ' StartBY must already hold FillArray_PT's values.
             FileOpen(openfile, OpenPalName, OpenMode.Binary)
+            FileNum_PT = openfile
             LastColorR = R_Array(0)
             LastColorG = G_Array(0)
             LastColorB = B_Array(0)
@@ -472,17 +475,17 @@ Module PaletteTransform
                         For help = 1 To indx - 2 Step 1
                             stepN = stepN + IndexPal(help)
                         Next
-                        ' Distance between band midpoints: half the start band, half the band
-                        ' before indx, and the whole bands between. With 16-wide bands and indx 3:
-                        ' 16 + 8 + 8 = 32.
-                        stepN = stepN + (IndexPal(0) / 2) + (IndexPal(indx - 1) / 2)
+                        ' Distance between band midpoints: half the start band, half band indx,
+                        ' and the whole bands between. With 16-wide bands and indx 3: 16 + 8 + 8
+                        ' = 32.
+                        stepN = stepN + (IndexPal(0) / 2) + (IndexPal(indx) / 2)
                     End If
                     If LastStepIndex > 0 And indx < 15 Then 'altri casi
                         stepN = 0
                         For help = LastStepIndex + 1 To indx - 2 Step 1
                             stepN = stepN + IndexPal(help)
                         Next
-                        stepN = stepN + (IndexPal(LastStepIndex) / 2) + (IndexPal(indx - 1) / 2)
+                        stepN = stepN + (IndexPal(LastStepIndex) / 2) + (IndexPal(indx) / 2)
                     End If
                     If LastStepIndex > 0 And indx = 15 Then
                         stepN = 0
@@ -630,8 +633,8 @@ Module PaletteTransform
     ''' <summary>
     ''' Rebuilds the whole palette in workFile_PT: colour 0 fills everything, then each selected
     ''' colour ramps from the previous one. Index 0 is always the start colour, whatever
-    ''' SelColors(0) holds. Any error jumps to END_ROUTINE, which closes the file and returns
-    ''' without a message, leaving a partly written palette.
+    ''' SelColors(0) holds. Any error jumps to END_ROUTINE, which closes the file and reports
+    ''' that the palette was not rebuilt.
     ''' </summary>
     Public Sub DoGradient()
         On Error GoTo END_ROUTINE
@@ -639,9 +642,9 @@ Module PaletteTransform
         Dim LastSelectedIndex As Short
         Dim openfile As Long
         openfile = FreeFile()
-        ' The colour writes go to file number 1, not openfile, so this works only when FreeFile
-        ' returned 1.
+        ' The colour writes go to FileNum_PT, the file opened here.
         FileOpen(openfile, workFile_PT, OpenMode.Binary)
+        FileNum_PT = openfile
         LastColorR = R_Array(0)
         LastColorG = G_Array(0)
         LastColorB = B_Array(0)
@@ -674,14 +677,14 @@ Module PaletteTransform
                     For u = 1 To i - 2 Step 1
                         stepN = stepN + IndexPal(u)
                     Next
-                    stepN = stepN + (IndexPal(0) / T2) + (IndexPal(i - 1) / T2)
+                    stepN = stepN + (IndexPal(0) / T2) + (IndexPal(i) / T2)
                 End If
                 If LastStepIndex > 0 And i < 15 Then 'altri casi
                     stepN = 0
                     For u = LastStepIndex + 1 To i - 2 Step 1
                         stepN = stepN + IndexPal(u)
                     Next
-                    stepN = stepN + (IndexPal(LastStepIndex) / T2) + (IndexPal(i - 1) / T2)
+                    stepN = stepN + (IndexPal(LastStepIndex) / T2) + (IndexPal(i) / T2)
                 End If
                 ' Same sum as the general case with i = 15: bands up to 13 in full, plus band 14.
                 If LastStepIndex > 0 And i = 15 Then 'altro caso
@@ -703,6 +706,7 @@ Module PaletteTransform
         Exit Sub
 END_ROUTINE:
         FileClose(openfile)
+        MsgBox("The palette could not be rebuilt.", MsgBoxStyle.Critical, "PelmeLin®")
     End Sub
 
     ''' <summary>

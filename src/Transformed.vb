@@ -30,6 +30,8 @@ Module Transformed
     Private StartBY_Tr(15) As Short
     Private StartBY_Tr16(15) As Short
     Private HederArray(24) As Byte
+    ''' <summary>The palette file that Colors_Fun and TwoColors_Fun_Tr write to.</summary>
+    Private FileNum_T As Integer
     '-----------------------------------------
     Sub ShowTransformedBscan()
         ' FillArray must follow LoadToEdit because it overwrites the IndexPal_Tr widths that
@@ -249,6 +251,8 @@ Module Transformed
         For i = 0 To 15
             IndexPal_Tr(i) = PosIndPal_Tr(i + 1) - PosIndPal_Tr(i)
             SumIndex = SumIndex + IndexPal_Tr(i)
+            ' The red byte of band i's first entry, where the flat path paints from.
+            StartBY_Tr16(i) = 25 + PosIndPal_Tr(i) * 4
         Next
 
         '------------------
@@ -313,6 +317,7 @@ Module Transformed
         ' CreateFilePalette_tr has just pointed workFile_T at TransformPath & "t.pal" and written
         ' its header. This call therefore opens that file, and not the temp file moved above.
         FileOpen(Filenumber, workFile_T, OpenMode.Binary)      ' Создание файла.
+        FileNum_T = Filenumber
         Dim i As Short
         For i = 0 To 15
             ' Each Colors_Fun call paints from StartByte to the end of the palette. The loop runs
@@ -321,8 +326,7 @@ Module Transformed
             NewColorR = R_Array_Tr(i)
             NewColorG = G_Array_Tr(i)
             NewColorB = B_Array_Tr(i)
-            ' Colors_Fun and TwoColors_Fun_Tr write through file number 1. The file opened here
-            ' has to be the one holding that number.
+            ' Colors_Fun and TwoColors_Fun_Tr write through FileNum_T, the file opened here.
             Colors_Fun()
         Next
         FileClose(Filenumber)
@@ -339,6 +343,7 @@ Module Transformed
         ' Открываем новый файл 
         Dim Filenumber As Integer = FreeFile()     ' Возвращаем свободный номер файла.
         FileOpen(Filenumber, workFile_T, OpenMode.Binary)      ' Создание файла.
+        FileNum_T = Filenumber
         '----------------
         Dim LastIndex As Short
         Dim i As Short
@@ -370,16 +375,16 @@ Module Transformed
                         stepN = stepN + IndexPal_Tr(LastIndex)
                     Next
                     ' stepN is how many entries the blend spends getting from the last color to
-                    ' the new one. With TrN = 0, each call gives 8 + 8 = 16, the gap between
-                    ' neighboring band middles.
-                    stepN = stepN + IndexPal_Tr(0) / pred + IndexPal_Tr(i - 1) / pred
+                    ' the new one: half of each neighboring band. With TrN = 0, each call gives
+                    ' 8 + 8 = 16, the gap between neighboring band middles.
+                    stepN = stepN + IndexPal_Tr(0) / pred + IndexPal_Tr(i) / pred
                 End If
                 If LastStepIndex > 0 And i < 15 Then
                     stepN = 0
                     For LastIndex = LastStepIndex + 1 To i - 2
                         stepN = stepN + IndexPal_Tr(LastIndex)
                     Next
-                    stepN = stepN + IndexPal_Tr(LastStepIndex) / pred + IndexPal_Tr(i - 1) / pred
+                    stepN = stepN + IndexPal_Tr(LastStepIndex) / pred + IndexPal_Tr(i) / pred
                 End If
                 If LastStepIndex > 0 And i = 15 Then
                     stepN = 0
@@ -405,19 +410,18 @@ Module Transformed
     Private Sub Colors_Fun()                         'перекраска массива пикселей
         Dim iByte As Byte
         Dim i As Short
-        ' 1049 is past the last R byte at 1045. With Step 4 the loop stops at 1045 when StartByte
-        ' is 25 + 4k.
-        For i = StartByte To 1049 Step 4
+        ' 1045, 1046 and 1047 are the R, G and B bytes of entry 255, the last entry.
+        For i = StartByte To 1045 Step 4
             iByte = NewColorR
-            FilePut(1, iByte, i)
+            FilePut(FileNum_T, iByte, i)
         Next
-        For i = StartByte + 1 To 1049 Step 4
+        For i = StartByte + 1 To 1046 Step 4
             iByte = NewColorG
-            FilePut(1, iByte, i)
+            FilePut(FileNum_T, iByte, i)
         Next
-        For i = StartByte + 2 To 1049 Step 4
+        For i = StartByte + 2 To 1047 Step 4
             iByte = NewColorB
-            FilePut(1, iByte, i)
+            FilePut(FileNum_T, iByte, i)
         Next
     End Sub
     ''' <summary>
@@ -505,7 +509,7 @@ Module Transformed
             CurrentColor = LastColorR
             For i = StartByte To 1045 Step 4
                 iByte = CurrentColor
-                FilePut(1, iByte, i)
+                FilePut(FileNum_T, iByte, i)
                 ' The loop runs past the target color to the end of the palette, so CurrentColor
                 ' keeps moving. Clamping keeps it in 0..255, because assigning a value outside
                 ' that range to a Byte would throw an overflow.
@@ -518,7 +522,7 @@ Module Transformed
             CurrentColor = LastColorR
             For i = StartByte To 1045 Step 4
                 iByte = CurrentColor
-                FilePut(1, iByte, i)
+                FilePut(FileNum_T, iByte, i)
                 If CurrentColor + slagF > 255 Then CurrentColor = 255 Else CurrentColor = CurrentColor + slagF
             Next
         End If
@@ -526,7 +530,7 @@ Module Transformed
         If LastColorR = NewColorR Then
             For i = StartByte To 1045 Step 4
                 iByte = LastColorR
-                FilePut(1, iByte, i)
+                FilePut(FileNum_T, iByte, i)
             Next
         End If
         '---
@@ -536,7 +540,7 @@ Module Transformed
             CurrentColor = LastColorG
             For i = StartByte + 1 To 1046 Step 4
                 iByte = CurrentColor
-                FilePut(1, iByte, i)
+                FilePut(FileNum_T, iByte, i)
                 If CurrentColor - slagF < 0 Then CurrentColor = 0 Else CurrentColor = CurrentColor - slagF
             Next
         End If
@@ -546,14 +550,14 @@ Module Transformed
             CurrentColor = LastColorG
             For i = StartByte + 1 To 1046 Step 4
                 iByte = CurrentColor
-                FilePut(1, iByte, i)
+                FilePut(FileNum_T, iByte, i)
                 If CurrentColor + slagF > 255 Then CurrentColor = 255 Else CurrentColor = CurrentColor + slagF
             Next
         End If
         If LastColorG = NewColorG Then
             For i = StartByte + 1 To 1046 Step 4
                 iByte = LastColorG
-                FilePut(1, iByte, i)
+                FilePut(FileNum_T, iByte, i)
             Next
         End If
         '---
@@ -563,7 +567,7 @@ Module Transformed
             CurrentColor = LastColorB
             For i = StartByte + 2 To 1047 Step 4
                 iByte = CurrentColor
-                FilePut(1, iByte, i)
+                FilePut(FileNum_T, iByte, i)
                 If CurrentColor - slagF < 0 Then CurrentColor = 0 Else CurrentColor = CurrentColor - slagF
             Next
         End If
@@ -573,14 +577,14 @@ Module Transformed
             CurrentColor = LastColorB
             For i = StartByte + 2 To 1047 Step 4
                 iByte = CurrentColor
-                FilePut(1, iByte, i)
+                FilePut(FileNum_T, iByte, i)
                 If CurrentColor + slagF > 255 Then CurrentColor = 255 Else CurrentColor = CurrentColor + slagF
             Next
         End If
         If LastColorB = NewColorB Then
             For i = StartByte + 2 To 1047 Step 4
                 iByte = LastColorB
-                FilePut(1, iByte, i)
+                FilePut(FileNum_T, iByte, i)
             Next
         End If
     End Sub
@@ -593,9 +597,9 @@ Module Transformed
             selForm.RedrawPalBMP()
 
             Dim all As Long
-            ' BscanArray is resized to match the current scan dimensions before the B-scan arrays
+            ' BscanArray is resized to match the form's scan dimensions before the B-scan arrays
             ' are rebuilt with the new palette.
-            all = Sp_Samples * ScansBscan
+            all = selForm.lblSampl.Text * selForm.lblScansBscan.Text
             ReDim BscanArray(all)
             ' When ScansBscan exceeds Sp_Amount, CreatBscan_Array_Cort builds the array. Otherwise
             ' CreatBscan_Array does.

@@ -18,6 +18,8 @@ Module TransformsPalette
     Dim RArray(256) As Byte
     Dim GArray(256) As Byte
     Dim BArray(256) As Byte
+    ''' <summary>The 24 header bytes of PalName, which GetPalette reads and BildPal writes.</summary>
+    Dim Header(23) As Byte
 
     ''' <summary>
     ''' Writes the fixed header bytes to the work file at position 1. Indices 0 to 23 are set, which
@@ -147,7 +149,7 @@ Module TransformsPalette
         ' separator.
         TrName = PublicSettings.PalDirAdd & "FF.pal"
         ' Binary mode does not shorten an existing file. Deleting it first means no bytes from an
-        ' older, longer file survive, including the first 24 bytes, which BildPal never writes.
+        ' older, longer file survive; BildPal writes the 24 header bytes and the entries.
         If System.IO.File.Exists(TrName) = True Then
             System.IO.File.Delete(TrName)
         End If
@@ -615,6 +617,7 @@ Module TransformsPalette
 
         FF = FreeFile()
         FileOpen(FF, GetPalette_name, OpenMode.Binary)
+        FileGet(FF, Header, 1)
         ik = 1
 
 
@@ -694,8 +697,9 @@ Module TransformsPalette
 
         z = FreeFile()
         FileOpen(z, TrName, OpenMode.Binary)
-        ' Entries start after the 24 header bytes. These two writes are entries 0 and 1, both set
-        ' to key 1.
+        ' The source palette's header comes first. Entries start after its 24 bytes. These two
+        ' writes are entries 0 and 1, both set to key 1.
+        FilePut(z, Header, 1)
         Zn = 25
 
         Rt1 = RArray(1)

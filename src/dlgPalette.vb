@@ -136,9 +136,9 @@ Public Class dlgPalette
                 'lub odswiezam calosc
                 f.lblPalette.Text = PalName
                 f.RedrawPalBMP()
-                ' ile is taken from Sp_Samples and ScansBscan before they are reread from the main
-                ' form's labels below, so BscanArray is sized with the earlier values.
-                ile = Sp_Samples * ScansBscan
+                ' ile is taken from the main form's labels, which Sp_Samples and ScansBscan are
+                ' reread from below, so BscanArray is sized for that form.
+                ile = f.lblSampl.Text * f.lblScansBscan.Text
                 Sp_Samples = f.lblSampl.Text
                 ScansBscan = f.lblScansBscan.Text
                 f.UppdateLocalSettings()
@@ -183,7 +183,7 @@ Public Class dlgPalette
                 Dim f As MainForm = SelectedFormTag
                 Dim ile As Long
                 f.RedrawPalBMP()
-                ile = Sp_Samples * ScansBscan
+                ile = f.lblSampl.Text * f.lblScansBscan.Text
                 ReDim BscanArray(ile)
                 If ScansBscan > Sp_Amount Then f.CreatBscan_Array_Cort() Else f.CreatBscan_Array()
 
@@ -1180,7 +1180,7 @@ Public Class dlgPalette
             GorBMPNew()
         Next
         ' The selection returns to the slot chosen before, under its default name palN.pal.
-        ' Pal_to_Remove itself is left at 8 by the loop.
+        Pal_to_Remove = SelDefNr
         PaN = "pal" + CStr(SelDefNr) + ".pal"
         PalName = PalDirAdd + PaN
         ApplyChanges()
