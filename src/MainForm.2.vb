@@ -36,9 +36,8 @@ Partial Public Class MainForm
         ReDim SWORD(SamPeFFT)
         Dim FFT_MaxF As Long
         Dim P_Ar As Long
-        ' A failing statement is skipped and the routine goes on, so results may keep values from
-        ' an earlier run.
-        On Error Resume Next
+        ' A failing statement ends the run at FullFFT_Error, and no spectrum is published.
+        On Error GoTo FullFFT_Error
         ''' Scale FFT
         MaxB = -PublicSettings.MaxB_y '-147.5
         MinB = PublicSettings.MaxB_y '17.5
@@ -50,9 +49,7 @@ Partial Public Class MainForm
         For jjx = 2 To 16
             P_Ar = 2 ^ jjx                                                ' Freq which us defined as 2^16 = 65536 Th.
             If P_Ar = Sp_SamplesLoc Then
-                ' On an exact power of two the size is taken from PublicSettings.Sp_Samples, not
-                ' from Sp_SamplesLoc.
-                CleanFile.FFTSIZE = PublicSettings.Sp_Samples
+                CleanFile.FFTSIZE = Sp_SamplesLoc
                 Exit For
             End If
         Next jjx
@@ -103,11 +100,13 @@ Partial Public Class MainForm
             ' 1-based. With 512 samples a record is 2064 bytes and scan 3 starts at byte 4129.
             ' Only the first Sp_SamplesLoc values of a record are read.
             FileNumPos = ((j - 1) * (Sp_SamplesLoc + 4) * 4) + 1                    ' from 1 position same as Start scan = 4 bytes
-            If FileNumPos + ((Sp_SamplesLoc + 4) * 4) > LOF(iFile1) Then Exit For
+            If FileNumPos + ((Sp_SamplesLoc + 4) * 4) > LOF(iFile1) + 1 Then Exit For
             FileGet(iFile1, SWORD, FileNumPos, False)
             For i = 0 To Sp_SamplesLoc - 1
                 CleanFile.Data(i) = SWORD(i)
             Next
+            ' The previous scan's transform is closed before the next is opened.
+            If Semifft <> 0 Then EoFFTClose(Semifft)
             Semifft = EoFFTInit(2, CleanFile.FFTSIZE, Vf, 0, 0, 1, 130, FILE_END, clEnd, NRow)
             EoFFT(Semifft, CleanFile.Data(1), CleanFile.Imag(1))
             For i = 1 To CleanFile.FFTSIZE / 2
@@ -226,6 +225,12 @@ Partial Public Class MainForm
         ReDim SWORD(0)
         System.GC.Collect()
         System.GC.WaitForPendingFinalizers()
+        Exit Sub
+FullFFT_Error:
+        FileClose(iFile1)
+        FileClose(iFile2)
+        Me.prFFT.Visible = False
+        Me.Cursor = System.Windows.Forms.Cursors.Default
     End Sub
 
     ''' <summary>
@@ -322,7 +327,7 @@ Partial Public Class MainForm
         If CleanFile.PartFFT = True Then
             For j = CleanFile.Scan_Start To CleanFile.Scan_End        ''' When  me.Scan_End Scansamount from user Complete array
                 FileNumPos = ((j - 1) * (Sp_SamplesLoc + 4) * 4) + 1
-                If FileNumPos + ((Sp_SamplesLoc + 4) * 4) > LOF(iFile1) Then Exit For
+                If FileNumPos + ((Sp_SamplesLoc + 4) * 4) > LOF(iFile1) + 1 Then Exit For
                 FileGet(iFile1, SWORD, FileNumPos, False)
                 ' Samples outside Samp_Start to Samp_End are zeroed, so only the chosen sample
                 ' window reaches the transform.
@@ -352,7 +357,7 @@ Partial Public Class MainForm
             End If
             For j = CleanFile.Scan_Start To CleanFile.Scan_End Step StatusFFT
                 FileNumPos = ((j - 1) * (Sp_SamplesLoc + 4) * 4) + 1
-                If FileNumPos + ((Sp_SamplesLoc + 4) * 4) > LOF(iFile1) Then Exit For
+                If FileNumPos + ((Sp_SamplesLoc + 4) * 4) > LOF(iFile1) + 1 Then Exit For
                 FileGet(iFile1, SWORD, FileNumPos, False)
                 FilePut(iFile2, SWORD, s0, False)
                 s0 = s0 + (Sp_SamplesLoc + 4) * 4
@@ -384,8 +389,8 @@ Partial Public Class MainForm
             For i = 1 To CleanFile.FFTSIZE / 2
                 CleanFile.FFT_BaseYp(i - 1) = (Math.Pow(CleanFile.Data(i) ^ 2 + CleanFile.Imag(i) ^ 2, 0.5)) * 2
             Next
-            Semifft = 0
             EoFFTClose(Semifft)
+            Semifft = 0
             If CleanFile.ModeFFT = 1 Then
                 If j = 1 Then
                     For sa = 2 To ((CleanFile.FFTSIZE / 2) - 1)

@@ -444,6 +444,7 @@ Partial Public Class MainForm
                 Amount_Depth = Dep / RangeStep_Depth
                 If Amount_Depth >= 4 And Amount_Depth <= 8 Then
                     AmountSteps_Depth = Amount_Depth
+                    lblAmSD.Text = AmountSteps_Depth
                     Exit Sub
                 End If
             End If
@@ -452,6 +453,7 @@ Partial Public Class MainForm
                 Amount_Depth = Dep / RangeStep_Depth
                 If Amount_Depth >= 4 And Amount_Depth <= 8 Then
                     AmountSteps_Depth = Amount_Depth
+                    lblAmSD.Text = AmountSteps_Depth
                     Exit Sub
                 End If
             End If
@@ -460,6 +462,7 @@ Partial Public Class MainForm
                 Amount_Depth = Dep / RangeStep_Depth
                 If Amount_Depth >= 4 And Amount_Depth <= 8 Then
                     AmountSteps_Depth = Amount_Depth
+                    lblAmSD.Text = AmountSteps_Depth
                     Exit Sub
                 End If
             End If
@@ -468,6 +471,7 @@ Partial Public Class MainForm
                 Amount_Depth = Dep / RangeStep_Depth
                 If Amount_Depth >= 4 And Amount_Depth <= 8 Then
                     AmountSteps_Depth = Amount_Depth
+                    lblAmSD.Text = AmountSteps_Depth
                     Exit Sub
                 End If
             End If
@@ -476,6 +480,7 @@ Partial Public Class MainForm
                 Amount_Depth = Dep / RangeStep_Depth
                 If Amount_Depth >= 4 And Amount_Depth <= 8 Then
                     AmountSteps_Depth = Amount_Depth
+                    lblAmSD.Text = AmountSteps_Depth
                     Exit Sub
                 End If
             End If
@@ -484,6 +489,7 @@ Partial Public Class MainForm
                 Amount_Depth = Dep / RangeStep_Depth
                 If Amount_Depth >= 4 And Amount_Depth <= 8 Then
                     AmountSteps_Depth = Amount_Depth
+                    lblAmSD.Text = AmountSteps_Depth
                     Exit Sub
                 End If
             End If
@@ -492,6 +498,7 @@ Partial Public Class MainForm
                 Amount_Depth = Dep / RangeStep_Depth
                 If Amount_Depth >= 4 And Amount_Depth <= 8 Then
                     AmountSteps_Depth = Amount_Depth
+                    lblAmSD.Text = AmountSteps_Depth
                     Exit Sub
                 End If
             End If
@@ -500,6 +507,7 @@ Partial Public Class MainForm
                 Amount_Depth = Dep / RangeStep_Depth
                 If Amount_Depth >= 4 And Amount_Depth <= 8 Then
                     AmountSteps_Depth = Amount_Depth
+                    lblAmSD.Text = AmountSteps_Depth
                     Exit Sub
                 End If
             End If
@@ -513,6 +521,7 @@ Partial Public Class MainForm
                     RangeStep_Depth = 4000
                 End If
                 AmountSteps_Depth = Dep / RangeStep_Depth
+                lblAmSD.Text = AmountSteps_Depth
                 Exit Sub
             End If
         End If
@@ -818,6 +827,7 @@ err_:
             picPal2.Refresh()
 
         Catch ex As Exception
+            FileClose(fn)
         End Try
     End Sub
 

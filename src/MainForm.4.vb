@@ -28,22 +28,22 @@ Partial Public Class MainForm
         IwIG = FreeFile()
         FileOpen(IwIG, PublicSettings.WpalPath, OpenMode.Binary)
         ' Each palette entry is 4 bytes, starting at 1-based byte 25: red at 25, green at 26, blue
-        ' at 27, then the next entry at 29. RowsSh is a Short, so a position past 32767 raises an
-        ' error and ends the sub at Eslut.
-        For RowsSh = Sm To LOF(IwIG) - 4 Step 4
+        ' at 27, then the next entry at 29, up to entry 255 at the end of a 1048-byte file. RowsSh
+        ' is a Short, so a position past 32767 raises an error and ends the sub at Eslut.
+        For RowsSh = Sm To LOF(IwIG) - 1 Step 4
             FileGet(IwIG, Awb, RowsSh)
             R_ArrayP(PalPos) = Awb
             PalPos = PalPos + 1
         Next
         PalPos = 0
-        For RowsSh = Sm + 1 To LOF(IwIG) - 4 Step 4
+        For RowsSh = Sm + 1 To LOF(IwIG) - 1 Step 4
             FileGet(IwIG, Awb, RowsSh)
             G_ArrayP(PalPos) = Awb
             PalPos = PalPos + 1
         Next
 
         PalPos = 0
-        For RowsSh = Sm + 2 To LOF(IwIG) - 4 Step 4
+        For RowsSh = Sm + 2 To LOF(IwIG) - 1 Step 4
             FileGet(IwIG, Awb, RowsSh)
             B_ArrayP(PalPos) = Awb
             PalPos = PalPos + 1
@@ -64,6 +64,7 @@ Partial Public Class MainForm
         Next
         MyPaletteWiggle = MyPaletteWigglen
 Eslut:
+        FileClose(IwIG)
     End Sub
     Public Sub ApplyWiggSettings()
         If PublicSettings.BscWigg = 0 Then Exit Sub
@@ -225,6 +226,9 @@ Eslut:
 
         MovWigg = False
 SiLut:
+        ' An error above ends the redraw here; the file is closed and the next update may run.
+        FileClose(MeDepF1)
+        MovWigg = False
     End Sub
 
     Private Sub picWattefall_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles picWattefall.DoubleClick
@@ -418,7 +422,7 @@ SiLut:
                 Scan_End = (e.X * ScansBscanLoc) / Bsc_Width + SelOne
                 Samp_End = (e.Y * Sp_Samples) / VertRulHeith
                 If Samp_End > Sp_SamplesLoc Then Samp_End = Sp_Samples
-                If Scan_End = Sp_AmountLoc Then Scan_End = Sp_AmountLoc
+                If Scan_End > Sp_AmountLoc Then Scan_End = Sp_AmountLoc
 
                 picWattefall.Refresh()
                 Exit Sub

@@ -108,11 +108,11 @@ Partial Public Class MainForm
     Const QS_TIMER As Short = &H10
     Const QS_HOTKEY As Short = &H80
     Const QS_KEY As Short = &H1
-    Const QS_MOUSE As Boolean = (QS_MOUSEMOVE Or QS_MOUSEBUTTON)
-    Const QS_INPUT As Boolean = (QS_MOUSE Or QS_KEY)
-    Const QS_ALLEVENTS As Boolean = (QS_INPUT Or QS_POSTMESSAGE Or QS_TIMER Or QS_PAINT Or QS_HOTKEY)
+    Const QS_MOUSE As Short = (QS_MOUSEMOVE Or QS_MOUSEBUTTON)
+    Const QS_INPUT As Short = (QS_MOUSE Or QS_KEY)
+    Const QS_ALLEVENTS As Short = (QS_INPUT Or QS_POSTMESSAGE Or QS_TIMER Or QS_PAINT Or QS_HOTKEY)
     Const QS_SENDMESSAGE As Short = &H40
-    Const QS_ALLINPUT As Boolean = (QS_SENDMESSAGE Or QS_PAINT Or QS_TIMER Or QS_POSTMESSAGE Or QS_MOUSEBUTTON Or QS_MOUSEMOVE Or QS_HOTKEY Or QS_KEY)
+    Const QS_ALLINPUT As Short = (QS_SENDMESSAGE Or QS_PAINT Or QS_TIMER Or QS_POSTMESSAGE Or QS_MOUSEBUTTON Or QS_MOUSEMOVE Or QS_HOTKEY Or QS_KEY)
 
     Private ZenterPen As System.Drawing.Pen
     ''' <summary>
@@ -480,7 +480,7 @@ Partial Public Class MainForm
         CalluppdateRuller()
     End Sub
 
-    ''' <summary>Traces in the temp file, which the readers write one fewer of than lblAmScans says.</summary>
+    ''' <summary>Traces in the temp file, as many as lblAmScans says.</summary>
     Private Function Records() As Long
         Return CLng(lblTsize.Text) \ ((Sp_SamplesLoc + 4) * 4)
     End Function

@@ -5,8 +5,9 @@ Module Point_Comma
         Dim res_Str As String
         ' Str_sourse must be set before calling.
         res_Str = Str_sourse.Replace(",", ".")
-        ' Parses by current culture; unparsable text throws InvalidCastException.
-        Sing_result = res_Str
+        ' Parses with the point as the decimal separator whatever the culture; unparsable text
+        ' throws FormatException.
+        Sing_result = Single.Parse(res_Str, Globalization.CultureInfo.InvariantCulture)
     End Sub
 
 End Module

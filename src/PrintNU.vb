@@ -107,13 +107,17 @@ Public Class PrintNu
         AddHandler picWigg.Paint, AddressOf picWigg_Paint
     End Sub
 
+    ''' <summary>
+    ''' Reads the page settings; PrinterSettingsOK tells whether they can be printed.
+    ''' </summary>
     Private Sub StartPrinting()
+        PrinterSettingsOK = False
         SelectedFormTag = MDIParent1.ActiveMdiChild
         If TypeOf SelectedFormTag Is MainForm Then
             Dim frmChild As MainForm
             frmChild = CType(SelectedFormTag, MainForm)
             Dim Wigg As Long = Val(txtTPage.Text)
-            ScanStrart = Fix(txtTStart.Text)
+            ScanStrart = Fix(Val(txtTStart.Text))
             ' A start of zero or less becomes 1 and is written back to the box.
             If ScanStrart <= 0 Then
                 ScanStrart = 1
@@ -141,9 +145,9 @@ Public Class PrintNu
                     PagePrint = 1
                 End If
                 If rbPAll.Checked Then
-                    ' All pages is the ceiling of total traces over traces per page; for example,
-                    ' 1000 traces at 300 per page gives 4 pages.
-                    PagePrint = Math.Ceiling(Sp_Amount / ScansPage)
+                    ' All pages is the ceiling of the traces from the start trace on over traces per
+                    ' page; for example, 1000 traces from trace 1 at 300 per page gives 4 pages.
+                    PagePrint = Math.Ceiling(LastTraces / ScansPage)
                     pb.Maximum = PagePrint
                     pb.Minimum = 0
                     pb.Value = 0
@@ -157,13 +161,14 @@ Public Class PrintNu
                 If rbPAll.Checked Then
                     ' Wiggle mode truncates instead, so a partial last group is not counted as a
                     ' page.
-                    PagePrint = Fix(Sp_Amount / AmWig_val)
+                    PagePrint = Fix(LastTraces / AmWig_val)
                     pb.Maximum = PagePrint
                     pb.Minimum = 0
                     pb.Value = 0
                 End If
 
             End If
+            PrinterSettingsOK = True
         End If
     End Sub
 
@@ -351,6 +356,7 @@ L0:
         Exit Sub
 L0:
         Me.Cursor = Cursors.Default
+        FileClose(FF)
     End Sub
 
     Public Sub BeginDraw()
@@ -502,6 +508,8 @@ L0:
     End Sub
     Public Sub PrintDoc()
         StartPrinting()
+        ' Settings that StartPrinting refused are not printed.
+        If Not PrinterSettingsOK Then Exit Sub
         PageNumber = 0
 
         ' The progress bar is shown only for multi-page jobs.

@@ -279,6 +279,7 @@ Public Class dlgFileInfo
                     ListBox1.Items.Add(t)
                 End If
             End While
+            pr_search.Close()
 
         End If
 
@@ -312,6 +313,7 @@ Public Class dlgFileInfo
             line = read1.ReadLine
             ListBox1.Items.Add(line)
         End While
+        read1.Close()
 
         Label8.Text = "Amount of traces : " & Sp_Amount
     End Sub
