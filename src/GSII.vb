@@ -175,9 +175,9 @@ Module GSII
         NSp_Samp = Sp_Samples
 
         If NSp_Samp > 0 AndAlso BitsSam > 0 AndAlso Sp_Size > 1025 Then
-            ' The data follow the 1024-byte header. For example, a file of 1025 + 512 * 2 * 100
-            ' bytes with 16-bit samples holds 100 scans.
-            Sp_Amount = ((Sp_Size - 1025) / (NSp_Samp * BitsSam))
+            ' The data follow the 1024-byte header, and only whole scans count. For example, a
+            ' file of 1024 + 512 * 2 * 100 bytes with 16-bit samples holds 100 scans.
+            Sp_Amount = ((Sp_Size - 1024) \ (NSp_Samp * BitsSam))
         Else
             Sp_Amount = 0
         End If

@@ -128,8 +128,8 @@ Module IDS
 
         FileClose(ind)
 
-        'count amount of traces
-        PublicSettings.Sp_Amount = CInt((PublicSettings.Sp_Size - StartByte) / (zon_samples * 2 + 4))
+        'count amount of traces: whole ones only, the first from its 4-byte marker at StartByte - 4
+        PublicSettings.Sp_Amount = CInt((PublicSettings.Sp_Size - StartByte + 5) \ (zon_samples * 2 + 4))
 
         'compensation "samples" in samples
         SampComp()

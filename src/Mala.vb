@@ -242,9 +242,9 @@ Module Mala
 
         Dim I_pos As Long = 0
         On Error GoTo Err1
-        ' Scans are malo_samples long in the file. Example: 1,024,000 bytes with 512 samples give
-        ' 1000 scans, and the loop below writes all of them.
-        PublicSettings.Sp_Amount = (PublicSettings.Sp_Size / (malo_samples * 2))
+        ' Scans are malo_samples long in the file, and only whole scans count. Example: 1,024,000
+        ' bytes with 512 samples give 1000 scans, and the loop below writes all of them.
+        PublicSettings.Sp_Amount = (PublicSettings.Sp_Size \ (malo_samples * 2))
 
         With MDIParent1.PrBar
             .Minimum = 0

@@ -507,7 +507,7 @@ Segy2SP_Error:
 
         PutPos = 1
 
-        Sp_Amount = Fix(Sp_Size - 3600) / ((Samples * 2) + 240)
+        Sp_Amount = Fix(Sp_Size - 3600) \ ((Samples * 2) + 240) ' whole traces only
 
         dlgImportFile.PB.Maximum = Sp_Amount
         dlgImportFile.PB.Value = 0
@@ -613,7 +613,7 @@ Segy2SP_Error:
 
         myFileStream = File.OpenWrite(MyTmpFile)
 
-        Sp_Amount = (FLen - 3600) / ((Sp_Samples * 4) + 240)
+        Sp_Amount = (FLen - 3600) \ ((Sp_Samples * 4) + 240) ' whole traces only
 
         MDIParent1.PrBar.Minimum = 0
         MDIParent1.PrBar.Maximum = Sp_Amount + 1
@@ -757,7 +757,7 @@ Segy2SP_Error:
 
         myFileStream = File.OpenWrite(MyTmpFile)
 
-        Sp_Amount = (FLen - 3600) / ((Sp_Samples * 4) + 240)
+        Sp_Amount = (FLen - 3600) \ ((Sp_Samples * 4) + 240) ' whole traces only
 
         MDIParent1.PrBar.Minimum = 0
         MDIParent1.PrBar.Maximum = Sp_Amount + 1
@@ -877,7 +877,7 @@ Segy2SP_Error:
 
         myFileStream = File.OpenWrite(MyTmpFile)
 
-        Sp_Amount = (FLen - 3600) / ((Sp_Samples * 4) + 240)
+        Sp_Amount = (FLen - 3600) \ ((Sp_Samples * 4) + 240) ' whole traces only
 
         MDIParent1.PrBar.Minimum = 0
         MDIParent1.PrBar.Maximum = Sp_Amount + 1
@@ -1004,7 +1004,7 @@ Segy2SP_Error:
         Dim PutPos As Long
         PutPos = 1
 
-        Sp_Amount = Fix(Sp_Size - 3600) / ((Samples * 2) + 240)
+        Sp_Amount = Fix(Sp_Size - 3600) \ ((Samples * 2) + 240) ' whole traces only
 
         SP_ScansMeter = 0
 

@@ -99,9 +99,10 @@ Module SensorsSoftword
                 min_y = 32768
             End If
             ' Each trace record is a 128-byte header followed by the samples at BitsSam bytes
-            ' each, e.g. 500 samples at 2 bytes give 500*2+128 = 1128 bytes per trace.
+            ' each, e.g. 500 samples at 2 bytes give 500*2+128 = 1128 bytes per trace. Only whole
+            ' traces count.
             dj = ss_samples * BitsSam + 128
-            Sp_Amount = FileLen / dj 'scans
+            Sp_Amount = FileLen \ dj 'scans
             ' Position 5 is the Single at byte offset 4 of the last trace's header, and that value
             ' divides the trace count to give SP_ScansMeter.
             FN1 = dj * (Sp_Amount - 1) + 5

@@ -129,10 +129,10 @@ Module VelrorenFiles
         PublicSettings.SP_System = bytI
 
         FileGet(Iopt, bytI, 78)
-        ' A record is Sp_Samples * 2 + 40 bytes; e.g. 512 samples in a 107900-byte file give
-        ' (107900 - 1500) / 1064 = 100 scans. CInt rounds to nearest, so a partial trailing record
-        ' can add one.
-        PublicSettings.Sp_Amount = CInt((PublicSettings.Sp_Size - PublicSettings.Start_byte) / (PublicSettings.Sp_Samples * 2 + 40))
+        ' A record is Sp_Samples * 2 + 40 bytes from the 1-based Start_byte; e.g. 512 samples in a
+        ' 107899-byte file give (107899 - 1500 + 1) \ 1064 = 100 scans. A partial trailing record
+        ' is not counted.
+        PublicSettings.Sp_Amount = CInt((PublicSettings.Sp_Size - PublicSettings.Start_byte + 1) \ (PublicSettings.Sp_Samples * 2 + 40))
         ' MaxB_y is the value GSF_SP stamps into the temp file at marker traces.
         PublicSettings.MaxB_y = 32767
         PublicSettings.min_y = 32768

@@ -142,11 +142,17 @@ Public Class ReaderTests
             End Sub)
     End Function
 
+    ''' <summary>A .rd3 of 20 traces of 66 samples, with its .rad.</summary>
+    Private Shared Function Rd3(ByVal name As String) As String
+        Dim path As String = Samples16(name, 66)
+        IO.File.WriteAllText(IO.Path.ChangeExtension(path, ".rad"), "SAMPLES:66" & vbCrLf & "FREQUENCY:1000.000000" & vbCrLf & "DISTANCE INTERVAL:1.500000" & vbCrLf & "TIMEWINDOW:64.000000" & vbCrLf & "START POSITION:0.000000" & vbCrLf)
+        Return path
+    End Function
+
     <Fact>
     Public Sub MalaFindsItsRadInAFolderWithCapitalsWhateverItsCase()
         ' 66 samples a trace, of which the first 64 are shown
-        Dim rd3 As String = Samples16("DAT_0001.rd3", 66)
-        IO.File.WriteAllText(IO.Path.ChangeExtension(rd3, ".rad"), "SAMPLES:66" & vbCrLf & "FREQUENCY:1000.000000" & vbCrLf & "DISTANCE INTERVAL:1.500000" & vbCrLf & "TIMEWINDOW:64.000000" & vbCrLf & "START POSITION:0.000000" & vbCrLf)
+        Dim rd3 As String = ReaderTests.Rd3("DAT_0001.rd3")
         Assert.NotEqual(rd3.ToLower(), rd3)
         Dim win As MainForm = OpenOne(rd3)
         HoldsTraces(win, 0)
@@ -247,6 +253,28 @@ Public Class ReaderTests
         HoldsTraces(OpenOne(Ids("ids.dt")), 0)
         Assert.Equal(64, PublicSettings.Time_Range, 3)
         ProfileWindowTests.CloseAll(TestApp.Main())
+    End Sub
+
+    ''' <summary>The file with zero bytes appended, as when a recording ends in the middle of a trace.</summary>
+    Private Shared Function Cut(ByVal path As String, ByVal bytes As Integer) As String
+        Using f As New IO.FileStream(path, IO.FileMode.Append)
+            f.Write(New Byte(bytes - 1) {}, 0, bytes)
+        End Using
+        Return path
+    End Function
+
+    <Fact>
+    Public Sub ACutLastTraceIsLeftOut()
+        ' a little more than half a trace after the 20 whole ones; the .sgy's ends 10 bytes into its samples
+        For Each f In {New With {.Path = Cut(Dzt("cut.dzt", False), 70), .First = 2}, New With {.Path = Cut(Profiles.Gsf("cut.gsf", 20), 100), .First = 0},
+                       New With {.Path = Cut(Rd3("cut.rd3"), 80), .First = 0}, New With {.Path = Cut(Dt1("cut.dt1", 64), 200), .First = 0},
+                       New With {.Path = Cut(Ids("cut.dt"), 100), .First = 0}, New With {.Path = Cut(SegY("cut.sgy", 3, False, 64), 250), .First = 0}}
+            Dim wins() As MainForm = Nothing
+            Assert.Null(TestApp.MessageOf(Sub() wins = Profiles.Open(TestApp.Main(), f.Path)))
+            Assert.True(PublicSettings.NotCorrupted)
+            HoldsTraces(wins.Single(), f.First)
+            ProfileWindowTests.CloseAll(TestApp.Main())
+        Next
     End Sub
 
 End Class
