@@ -92,7 +92,7 @@ Module GPRMax
             FileGet(FileNum, itmp16, 11) 'Amount of user bytes in header
             AmountMark = itmp16
             ' A negative user-byte size makes this negative. StartData can then fall below 1,
-            ' which is rejected below.
+            ' which is rejected below, as are scans that pass the end of the file.
             AmBytes1 = (AmountMark + 12) * AmountUserH 'Size of user headers in bytes
         End If
         If AmountRecH > 0 Then
@@ -104,7 +104,7 @@ Module GPRMax
         DConst = 9
         'Start of the data: header, title, user headers, rx headers and boxes
         Pos = 16 + Size_Titel + 32 + AmBytes1 + AmBytes2 + AmBytes3 : StartData = Pos
-        If StartData < 1 Then
+        If StartData < 1 OrElse StartData + 12L * Iter_sampl * Sp_Amount > FileLength Then
             RejectHeader(FileNum)
             Exit Sub
         End If
@@ -158,7 +158,7 @@ Module GPRMax
             Dim yMaxF As Single
             ' Each sample is three Singles. Only the first of each triple is kept.
             fileR1 = Sp_Samples * 3 'Amount of points in scan for read
-            ReDim MaxArray(fileR1)
+            ReDim MaxArray(fileR1 - 1)
             ' Scan stride is 12 × Iter_sampl bytes. The + 1 makes the 0-based offset usable by
             ' FileGet.
             Position = StartData + 12 * Iter_sampl * fileI + 1
