@@ -44,6 +44,8 @@ Module IDS
         Dim a(3) As Byte
 
         ind = FreeFile()
+        ' A header field that does not convert ends the load at GetInfo_Error as a corrupted file.
+        On Error GoTo GetInfo_Error
         FileOpen(ind, PublicSettings.OpenFileRealPath, OpenMode.Binary)
 
         'get samples on zond
@@ -127,6 +129,7 @@ Module IDS
         Next l2
 
         FileClose(ind)
+        On Error GoTo 0
 
         'count amount of traces: whole ones only, the first from its 4-byte marker at StartByte - 4
         PublicSettings.Sp_Amount = CInt((PublicSettings.Sp_Size - StartByte + 5) \ (zon_samples * 2 + 4))
@@ -135,7 +138,12 @@ Module IDS
         SampComp()
 
         DoZON()
-
+        Exit Sub
+GetInfo_Error:
+        MsgBox("File corrupted!", MsgBoxStyle.Critical, "PelmeLin®")
+        PublicSettings.NotCorrupted = False
+        PublicSettings.MyTmpFile = ""
+        FileClose(ind)
     End Sub
 
     ''' <summary>
