@@ -731,11 +731,10 @@ err_:
 
 
         Next I
-        Dim hGlob As IntPtr = IntPtr.Zero
-
         '####################################################
 
-        hGlob = System.Runtime.InteropServices.Marshal.AllocHGlobal( _
+        ' The block is allocated on the first call and refilled with the same bytes after that.
+        If hGlob = IntPtr.Zero Then hGlob = System.Runtime.InteropServices.Marshal.AllocHGlobal( _
             System.Runtime.InteropServices.Marshal.SizeOf(GetType(Byte)) * (NyArray.Length))
 
         '########################################################################
@@ -748,9 +747,6 @@ err_:
         ' must stay allocated for as long as PalBitmap1 is used. A stride of 256 with a width of
         ' 256 means one byte per pixel, so the block must hold at least 256 * 50 bytes.
         PalBitmap1 = New System.Drawing.Bitmap(256, 50, 256, formatPal, hGlob)
-        ' Clearing the local only drops the handle. The unmanaged block stays allocated, and each
-        ' call to GorBMP allocates a new one.
-        hGlob = Nothing
 
     End Sub
     ''' <summary>

@@ -211,6 +211,7 @@ Partial Public Class MainForm
 
     Private formatPal As PixelFormat
     Private PalBitmap1 As Bitmap
+    Private hGlob As IntPtr ' the unmanaged pixels behind PalBitmap1, allocated once by GorBMP
 
     Private R_ArrayP() As Byte
     Private G_ArrayP() As Byte

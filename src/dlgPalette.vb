@@ -17,6 +17,11 @@ Public Class dlgPalette
     Dim Height_bmp As Long = 50
     Dim NyArray() As Byte
     ''' <summary>
+    ''' The unmanaged pixels behind every strip bitmap. GorBMP and GorBMPNew fill it with the same
+    ''' gradient, so it is allocated once and shared.
+    ''' </summary>
+    Dim pNyArr As System.IntPtr
+    ''' <summary>
     ''' With 8bpp indexed pixels every byte is a palette index, so a strip is recoloured by
     ''' replacing its palette alone.
     ''' </summary>
@@ -617,8 +622,7 @@ Public Class dlgPalette
                 XX += 1
             Next
         Next y
-        Dim pNyArr As System.IntPtr
-        pNyArr = Marshal.AllocHGlobal(Marshal.SizeOf(GetType(Byte)) * NyArray.Length)
+        If pNyArr = IntPtr.Zero Then pNyArr = Marshal.AllocHGlobal(Marshal.SizeOf(GetType(Byte)) * NyArray.Length)
         System.Runtime.InteropServices.Marshal.Copy(NyArray, 0, pNyArr, NyArray.Length)
         ' All eight strips wrap the same unmanaged pixel buffer, and only their palettes differ.
         ' The stride of 256 equals the width because 8bpp indexed uses one byte per pixel. The
@@ -827,8 +831,8 @@ Public Class dlgPalette
     End Sub
 
     ''' <summary>
-    ''' Builds the same index gradient as GorBMP into a new buffer and bitmap, then loads the
-    ''' palette of OpenPalName into it for the selected slot.
+    ''' Builds the same index gradient as GorBMP into the shared buffer and a new bitmap, then
+    ''' loads the palette of OpenPalName into it for the selected slot.
     ''' </summary>
     Public Sub GorBMPNew()
         Dim IValue As Byte
@@ -850,8 +854,7 @@ Public Class dlgPalette
                 XX += 1
             Next
         Next y
-        Dim pNyArr As System.IntPtr
-        pNyArr = Marshal.AllocHGlobal(Marshal.SizeOf(GetType(Byte)) * NyArray.Length)
+        If pNyArr = IntPtr.Zero Then pNyArr = Marshal.AllocHGlobal(Marshal.SizeOf(GetType(Byte)) * NyArray.Length)
         System.Runtime.InteropServices.Marshal.Copy(NyArray, 0, pNyArr, NyArray.Length)
         'UWAGA tu wyliczam nowa palete z wczytanego pliku
         PalBitmapNew = New Bitmap(256, 50, 256, format, pNyArr)
