@@ -70,6 +70,77 @@ Partial Class MainForm
     Friend WithEvents lstSampl As System.Windows.Forms.ListBox
     Friend WithEvents lblPFr As System.Windows.Forms.Label
     Friend WithEvents lblLoad As System.Windows.Forms.Label
+    Friend WithEvents picWattefall As System.Windows.Forms.PictureBox
+    Friend WithEvents lblZoom As System.Windows.Forms.Label
+    Friend WithEvents lblRV As System.Windows.Forms.Label
+    Friend WithEvents lblStartTime As System.Windows.Forms.Label
+    Friend WithEvents lblEnd_Samp As System.Windows.Forms.Label
+    Friend WithEvents lblStart_samp As System.Windows.Forms.Label
+    Friend WithEvents lblScan_Show As System.Windows.Forms.Label
+    Friend WithEvents lblScanStart As System.Windows.Forms.Label
+    Friend WithEvents lblDoZoom As System.Windows.Forms.Label
+    Friend WithEvents lblWigg As System.Windows.Forms.Label
+    Friend WithEvents lblDepthCoff As System.Windows.Forms.Label
+    Friend WithEvents lstRange As System.Windows.Forms.ListBox
+    Friend WithEvents lblDep As System.Windows.Forms.Label
+    Friend WithEvents lblAmSD As System.Windows.Forms.Label
+    Friend WithEvents lblLstAm As System.Windows.Forms.Label
+    Friend WithEvents lblWiggVal As System.Windows.Forms.Label
+    Friend WithEvents lblChop As System.Windows.Forms.Label
+    Public WithEvents HS_Wigg As System.Windows.Forms.HScrollBar
+    Friend WithEvents lblProV As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Pal_Ruller As System.Windows.Forms.PictureBox
+    Friend WithEvents lblDepZoom As System.Windows.Forms.Label
+    Friend WithEvents lstScansB As System.Windows.Forms.ListBox
+    Friend WithEvents lblScansBscanGSkip As System.Windows.Forms.Label
+    Friend WithEvents picPal2 As System.Windows.Forms.PictureBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents lblxd As System.Windows.Forms.Label
+    Friend WithEvents lblLayerMethod As System.Windows.Forms.Label
+    Friend WithEvents lblLPointCounter As System.Windows.Forms.Label
+    Friend WithEvents lblDoLayers As System.Windows.Forms.Label
+    Friend WithEvents lblLSamN As System.Windows.Forms.Label
+    Friend WithEvents lblLTrNr As System.Windows.Forms.Label
+    Friend WithEvents lblS_do As System.Windows.Forms.Label
+    Friend WithEvents lblTr_do As System.Windows.Forms.Label
+    Friend WithEvents chLayers As System.Windows.Forms.CheckBox
+    Friend WithEvents lblStartEditLayer As System.Windows.Forms.Label
+    Friend WithEvents lblCleanLayer As System.Windows.Forms.Label
+    Friend WithEvents lblInterp As System.Windows.Forms.Label
+    Friend WithEvents lblSBrD As System.Windows.Forms.Label
+    Friend WithEvents lblProz As System.Windows.Forms.Label
+    Friend WithEvents lblTracesComp As System.Windows.Forms.Label
+    Friend WithEvents lblSelectedSamp As System.Windows.Forms.Label
+    Friend WithEvents lblLayerLastTrace As System.Windows.Forms.Label
+    Friend WithEvents lblAmpVal As System.Windows.Forms.Label
+    Friend WithEvents lblLayerG_color As System.Windows.Forms.Label
+    Friend WithEvents lblLayerB_color As System.Windows.Forms.Label
+    Friend WithEvents lblWidth As System.Windows.Forms.Label
+    Friend WithEvents prFFT As System.Windows.Forms.ProgressBar
+    Friend WithEvents lblLayersPoints As System.Windows.Forms.Label
+    Friend WithEvents lblGStart As System.Windows.Forms.Label
+    Friend WithEvents lblGEnd As System.Windows.Forms.Label
+    Friend WithEvents lblUSEGPS As System.Windows.Forms.Label
+    Friend WithEvents lblSystemU As System.Windows.Forms.Label
+    Friend WithEvents lblScansBscan As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents lblTrN As System.Windows.Forms.Label
+    Friend WithEvents lblPathLon As System.Windows.Forms.Label
+    Friend WithEvents lblPathLat As System.Windows.Forms.Label
+    Friend WithEvents lblPathE As System.Windows.Forms.Label
+    Friend WithEvents lblPathN As System.Windows.Forms.Label
+    Friend WithEvents lblGPSN As System.Windows.Forms.Label
+    Friend WithEvents lblMarkV As System.Windows.Forms.Label
+    Friend WithEvents lblDMo As System.Windows.Forms.Label
+    Friend WithEvents lblNgr As System.Windows.Forms.Label
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents lblB_m As System.Windows.Forms.Label
+    Friend WithEvents lblG_m As System.Windows.Forms.Label
+    Friend WithEvents lblR_m As System.Windows.Forms.Label
+    Friend WithEvents lblAmWig As System.Windows.Forms.Label
+    Friend WithEvents lblDrawGPS_Markers As System.Windows.Forms.Label
 
     'NOTE: The following procedure is required by the Windows Form Designer
     <System.Diagnostics.DebuggerStepThrough()> _
