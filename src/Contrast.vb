@@ -57,7 +57,6 @@ Module Contrast
             IndexPal(j) = PosIndPal_Contr(j + 1) - PosIndPal_Contr(j)
             strt_i = strt_i + IndexPal(j)
         Next
-        Dim inter As Int16
         StartInsex16(0) = 0
         ' StartInsex16(i) is the first entry of band i and StartInsex(i) is its midpoint.
         ' GradArray holds the distance between two midpoints. Example: widths 16 and 16 give start
@@ -133,7 +132,7 @@ Module Contrast
     ''' Example: 200 to 100 over stepN 50 gives 200, 198, 196 and so on.
     ''' </summary>
     Public Sub TwoColors_FunContr()
-        Dim Color As Byte, ColorBr As Single, SelColors As Int16, differ As Int16, increm As Single, ColN As Int16
+        Dim Color As Byte, ColorBr As Single, differ As Int16, increm As Single, ColN As Int16
         If LastColorR > NewColorR Then
             differ = LastColorR - NewColorR
             ' If stepN is 0 the increment becomes infinite. Every entry after the first is then 0

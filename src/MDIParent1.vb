@@ -307,7 +307,7 @@ Partial Public Class MDIParent1
 
                 PublicSettings.MyTmpFile = My.Computer.FileSystem.GetTempFileName()
 
-                Dim Reps_f, str1 As String
+                Dim str1 As String
                 str1 = ResultFile
                 FileExt = System.IO.Path.GetExtension(ResultFile)
 

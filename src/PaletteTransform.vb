@@ -419,7 +419,6 @@ Module PaletteTransform
         Dim Coloraddress(15) As Short
         Dim addrr As Short
         Dim Color As Byte
-        Dim N_Color As Byte
         Dim indx As Short
         ReDim SelColors(15)
         OpenPalName = PublicSettings.PalDirAdd & "\" & PublicSettings.PalNameFileTran
@@ -714,16 +713,13 @@ END_ROUTINE:
     ''' workFile_PT.
     ''' </summary>
     Public Sub LoadToEdit_PT()
-        Dim i As Short
         Dim Coloraddress() As Short
         Dim addrr As Short
         Dim Color As Byte
-        Dim N_Color As Byte
         Dim FileContenc() As Byte
         Dim filetemp As String
         filetemp = PublicSettings.PalDirAdd & "\" & PublicSettings.SelectedFileName
         Dim spaz As Long
-        Dim END_FILE As Long
         Dim Sizeofile As Long
         Dim fileLoad As Integer
         Dim u As Short

@@ -87,7 +87,7 @@ Module SEG
     Private Sub GetInfo()
 
         Dim OneByte As Short, B(1) As Byte, B1(10) As Byte, inx As Integer
-        Dim Dat_format As Integer, P As Single
+        Dim Dat_format As Integer
         Dim Flag As Boolean = True
         Dim TempString As String
         inx = FreeFile()
@@ -480,17 +480,14 @@ Segy2SP_Error:
     ''' </summary>
     Private Sub DoFormat3()
 
-        Dim tmp_filn As String
-        Dim ShortVal As Short
-        Dim Seek As Long, GetPos As Long, PutPos As Long, StartByte As Long
-        Dim Inx1 As Integer, Inx2 As Integer, Inx3 As Integer, CheckSpace As Long, CalcStop As Long
+        Dim Seek As Long, PutPos As Long, StartByte As Long
+        Dim Inx1 As Integer, Inx2 As Integer, Inx3 As Integer, CheckSpace As Long
         Dim Tmp_Val As Single, K As Long
 
         StartByte = 3840 + 1
 
         PutPos = 1
         Dim SampBitSize As Long
-        Dim SampByteSize As Long
 
         SampBitSize = Samples * 2
         ReDim SingInt(Samples - 1)
@@ -859,8 +856,8 @@ Segy2SP_Error:
     Private Sub DoFormat5()
         NotCorrupted = False
         Dim Inx1 As Integer, Inx2 As Long = FreeFile(), Seek As Long, CheckSpace As Long
-        Dim ShortVal As Short, SampBitSize As Long, SampByteSize As Long
-        Dim K As Long, K1 As Long, StartByte As Long, StopPoint As Long
+        Dim SampByteSize As Long
+        Dim K As Long, K1 As Long, StartByte As Long
         Dim MyCopyTemp As String
 
         MyCopyTemp = My.Computer.FileSystem.GetTempFileName
@@ -918,7 +915,7 @@ Segy2SP_Error:
                 ShInd = ShInd + 1
             Next J 'do one scan line at a time
 
-            Dim SingVal As Single, LngVal As Long
+            Dim SingVal As Single
 
             For K1 = 0 To Sp_Samples - 1 'pull in the data points
                 SingVal = GeoDataArray(K1)
@@ -971,12 +968,10 @@ Segy2SP_Error:
     ''' </summary>
     Private Sub DoFormat3_rev()
 
-        Dim ShortVal As Short
-        Dim Seek As Long, GetPos As Long, StartByte As Long
-        Dim Inx1 As Integer, Inx2 As Integer, Inx3 As Integer, CheckSpace As Long, CalcStop As Long
-        Dim Tmp_Val As Single, K As Long, K1 As Long
+        Dim Seek As Long, StartByte As Long
+        Dim Inx1 As Integer, CheckSpace As Long
+        Dim K As Long, K1 As Long
 
-        Dim SampBitSize As Long
         Dim SampByteSize As Long
         Dim SampMaxIndex As Short
 
@@ -1025,7 +1020,6 @@ Segy2SP_Error:
 
             ReDim GeoDataArray(Sp_Samples)
             Dim SingVal As Single
-            Dim CalcLen As Integer
 
             For K1 = 0 To Sp_Samples - 1
                 ' The samples are stored high byte first.
@@ -1116,7 +1110,7 @@ Segy2SP_Error:
         sum3 = 0
         'gets the byte from the datafile, 4 total for 1 cell value
         Dim Expon2 As Byte, c_sign As Short, Temp_i As Short, Count As Short, c_Exp As Short, d_Exp As Short, aMantissa As Double
-        Dim m As Short, Temp_a As Short, i As Short, e_Exp As Short, Temp_result As Double
+        Dim Temp_a As Short, i As Short, Temp_result As Double
         Temp_i = SingByte(ByteIndex) And 128
         If Temp_i Then c_sign = -1 Else c_sign = 1
         Temp_i = SingByte(ByteIndex) And 127
@@ -1172,7 +1166,7 @@ Segy2SP_Error:
         sum1 = 0
         sum2 = 0
         sum3 = 0
-        Dim Temp_i As Short, Sign As Short, c_Exp As Short, Count As Short, i As Short, Temp_Result As Double
+        Dim Temp_i As Short, Sign As Short, i As Short, Temp_Result As Double
         Temp_i = SingByte(ByteIndex) And 128
         If Temp_i Then Sign = -1 Else Sign = 1
         Temp_i = SingByte(ByteIndex) And 127
@@ -1236,7 +1230,7 @@ Segy2SP_Error:
     ''' </summary>
     Function Dec2Bit(ByVal val As Short) As Short
 
-        Dim TheNum As Double, i As Short, Bit As Short, Bits As Short, xNum As Double, nIndex As Short
+        Dim TheNum As Double, i As Short, Bits As Short, xNum As Double, nIndex As Short
         Dim MyTempArr(7) As Short
 
         Bits = 8

@@ -599,7 +599,6 @@ Public Class dlgPalette
     Private Sub GorBMP()
         Dim IValue As Byte
         Dim Ile As Long
-        Dim x As Long
         Dim y As Long
         Ile = Bred_bmp * Height_bmp
         ' ReDim takes an upper bound, so NyArray has Ile + 1 elements. For example, 256 * 50 =
@@ -754,8 +753,6 @@ Public Class dlgPalette
         Dim dbf_name As String
         Dim dbf_in As String
         Dim dbf_out As String
-        Dim dbf_pom As String
-        Dim n As Integer
         Dim dbf_dir As String
         Dim barr(10) As Byte
         Dim Lof_d As Long
@@ -837,7 +834,6 @@ Public Class dlgPalette
     Public Sub GorBMPNew()
         Dim IValue As Byte
         Dim Ile As Long
-        Dim x As Long
         Dim y As Long
         Ile = Bred_bmp * Height_bmp
         ReDim NyArray(Ile)
@@ -1114,13 +1110,9 @@ Public Class dlgPalette
     End Sub
 
     Private Sub btnRestore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim Fn As String
         Dim dbf_name As String
         Dim dbf_in As String
         Dim dbf_out As String
-        Dim dbf_pom As String
-        Dim n As Integer
-        Dim dbf_dir As String
         Dim barr(10) As Byte
         Dim Lof_d As Long
         Dim c As Int16
