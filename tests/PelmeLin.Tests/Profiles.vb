@@ -1,5 +1,5 @@
 ''' <summary>
-''' Radar files made as the readers expect them (shared/analysis/readers.md), and opened through
+''' Radar files made as the readers expect them, and opened through
 ''' File > Open as a user does: the path typed into the open dialog and Open pressed.
 ''' </summary>
 Module Profiles

@@ -1,7 +1,7 @@
 Imports System.Text
 
 ''' <summary>
-''' Each format, made as its recipe in shared/analysis/readers.md says (20 traces of 64 samples,
+''' Each format, made as its reader expects it (20 traces of 64 samples,
 ''' sample k of trace t = Profiles.Value(t, k)), opened through File > Open.
 ''' </summary>
 Public Class ReaderTests
