@@ -432,7 +432,7 @@ ErrorHandler:
     End Sub
 
 
-    Private Sub dlgFileInfo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileInfo.Click
+    Private Sub FileInfo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileInfo.Click
         On Error GoTo ErrorHandler
         SelectedFormTag = Me.ActiveMdiChild
         If TypeOf SelectedFormTag Is MainForm Then
